@@ -1,0 +1,178 @@
+Imports System.IO
+Imports SharpCompress.Common
+Imports SharpCompress.Reader
+Imports SharpCompress.Reader.IReaderExtensions
+
+''' <summary>
+''' Lists or extracts archive entries through the SharpCompress reader, which detects the
+''' archive format from the stream.
+''' </summary>
+Public Class i68RARManager
+
+#Region " Variables "
+
+    Private _ArchiveName As String
+
+#End Region
+
+#Region " Constructors "
+
+    Public Sub New()
+
+    End Sub
+
+    Public Sub New(ByVal fullarchivename As String)
+
+        ArchiveName = fullarchivename
+
+    End Sub
+
+#End Region
+
+#Region " Methods "
+
+    ''' <summary>
+    ''' Returns Nothing in every case, whether extraction succeeds or fails.
+    ''' </summary>
+    Public Function ExtractFiles() As String
+
+        Try
+
+            Using stream = IO.File.OpenRead(ArchiveName)
+                ' KeepStreamsOpen leaves closing the file stream to the Using block.
+                Dim reader As IReader = SharpCompress.Reader.ReaderFactory.Open(stream, Options.KeepStreamsOpen)
+
+                ' Without a target, files go to a temp folder under the user's Documents, and
+                ' that path is kept for later calls.
+                If IsNothing(TargetPath) Then
+                    TargetPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\temp"
+                End If
+
+                While reader.MoveToNextEntry()
+
+                    ' Entries whose path would resolve outside the target folder are skipped.
+                    If IsInsideDirectory(TargetPath, reader.Entry.FilePath) Then
+                        reader.WriteEntryToDirectory(TargetPath, ExtractOptions.ExtractFullPath Or ExtractOptions.Overwrite)
+                    End If
+
+                End While
+
+            End Using
+
+            Return Nothing
+
+        Catch ex As Exception
+
+            Return Nothing
+
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Extracts only files whose path contains the filter, ignoring case. True only means no
+    ''' exception occurred, not that anything matched.
+    ''' </summary>
+    Public Function ExtractFiles(ByVal filterstring As String) As Boolean
+
+        Try
+
+            Using stream = IO.File.OpenRead(ArchiveName)
+                Dim reader As IReader = SharpCompress.Reader.ReaderFactory.Open(stream, Options.KeepStreamsOpen)
+
+                If IsNothing(TargetPath) Then
+                    TargetPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\temp"
+                End If
+
+                While reader.MoveToNextEntry()
+
+                    If Not reader.Entry.IsDirectory Then
+
+                        If InStr(reader.Entry.FilePath.ToLower, filterstring.ToLower) AndAlso IsInsideDirectory(TargetPath, reader.Entry.FilePath) Then reader.WriteEntryToDirectory(TargetPath, _
+                               ExtractOptions.ExtractFullPath Or ExtractOptions.Overwrite)
+
+                    End If
+
+                End While
+
+            End Using
+
+        Catch ex As Exception
+
+            Return False
+
+        End Try
+
+        Return True
+
+    End Function
+
+    ''' <summary>
+    ''' True only when the combined path stays under baseDir. An empty baseDir means the current
+    ''' folder. Example: "..\x.txt" under C:\out\ resolves to C:\x.txt and is rejected.
+    ''' </summary>
+    Private Shared Function IsInsideDirectory(ByVal baseDir As String, ByVal entryPath As String) As Boolean
+        Try
+            Dim root As String = Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir))
+            ' The trailing separator stops a sibling folder such as C:\out2 from passing a
+            ' prefix check against C:\out.
+            If Not root.EndsWith(Path.DirectorySeparatorChar.ToString()) Then root &= Path.DirectorySeparatorChar
+            Dim full As String = Path.GetFullPath(Path.Combine(root, entryPath))
+            Return full.StartsWith(root, StringComparison.OrdinalIgnoreCase)
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Adds file entry paths to FileList without clearing it first, so repeated calls add the
+    ''' same paths again. Returns Nothing in every case.
+    ''' </summary>
+    Public Function GetFileList() As String
+
+        Try
+
+            Using stream = File.OpenRead(ArchiveName)
+                Dim reader As IReader = SharpCompress.Reader.ReaderFactory.Open(stream, Options.KeepStreamsOpen)
+
+                While reader.MoveToNextEntry()
+
+                    If Not reader.Entry.IsDirectory Then
+
+                        FileList.Add(reader.Entry.FilePath)
+
+                    End If
+
+                End While
+            End Using
+
+            Return Nothing
+
+        Catch ex As Exception
+
+            Return Nothing
+
+        End Try
+    End Function
+
+#End Region
+
+#Region " Properties "
+
+    Public Property ArchiveName() As String
+        Get
+            Return _ArchiveName
+        End Get
+        Set(ByVal Value As String)
+            _ArchiveName = Value
+            If InStr(_ArchiveName, ".") = 0 Then _ArchiveName = _ArchiveName & ".rar"
+        End Set
+    End Property
+
+    Public Property FileList() As New List(Of String)
+
+    Public Property TargetPath() As String
+
+#End Region
+
+End Class
