@@ -722,7 +722,7 @@ Public Module i68FifaManager
                         End If
 
                     Case "eyes"
-                        If myAsset.IsHeadFile Then
+                        If myAsset.IsHeadFile(False) Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
                             If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                                 Logger.WriteLine("identificata texture occhi compatibile.")

@@ -1618,7 +1618,7 @@ Public Class i68FifaScript
                         Catch ex As Exception
                             ' A column missing from the import is filled from the target's first
                             ' row, so the target must not be empty.
-                            newrecord(column.ColumnName) = target.DataTable(0)(column.ColumnName)
+                            newrecord(column.ColumnName) = target.DataTable.Rows(0)(column.ColumnName)
                         End Try
                     Next
                     If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
@@ -1781,7 +1781,7 @@ Public Class i68FifaScript
                         Catch ex As Exception
                             ' A column the import lacks takes its value from the target's first
                             ' row, so the target must hold at least one row.
-                            newrecord(column.ColumnName) = target.DataTable(0)(column.ColumnName)
+                            newrecord(column.ColumnName) = target.DataTable.Rows(0)(column.ColumnName)
                         End Try
                     Next
                     If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then

@@ -351,12 +351,12 @@ Public Class i68FifaTable
 
         ' An unlisted mode leaves both flags False.
         Select Case mergingmode
-            Case i68FifaManager.MergingModes.Default
+            Case i68FifaManager.MergingModes.AddOverwrite
                 inserton = True
                 updateon = True
-            Case i68FifaManager.MergingModes.InsertOnly
+            Case i68FifaManager.MergingModes.Add
                 inserton = True
-            Case i68FifaManager.MergingModes.UpdateOnly
+            Case i68FifaManager.MergingModes.Overwrite
                 updateon = True
         End Select
 

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports SharpCompress.Common
-Imports SharpCompress.Reader
-Imports SharpCompress.Reader.IReaderExtensions
+Imports SharpCompress.Readers
+Imports SharpCompress.Readers.IReaderExtensions
 
 ''' <summary>
 ''' Lists or extracts archive entries through the SharpCompress reader, which detects the
@@ -40,7 +40,7 @@ Public Class i68RARManager
 
             Using stream = IO.File.OpenRead(ArchiveName)
                 ' KeepStreamsOpen leaves closing the file stream to the Using block.
-                Dim reader As IReader = SharpCompress.Reader.ReaderFactory.Open(stream, Options.KeepStreamsOpen)
+                Dim reader As IReader = SharpCompress.Readers.ReaderFactory.Open(stream, New ReaderOptions With {.LeaveStreamOpen = True})
 
                 ' Without a target, files go to a temp folder under the user's Documents, and
                 ' that path is kept for later calls.
@@ -51,8 +51,8 @@ Public Class i68RARManager
                 While reader.MoveToNextEntry()
 
                     ' Entries whose path would resolve outside the target folder are skipped.
-                    If IsInsideDirectory(TargetPath, reader.Entry.FilePath) Then
-                        reader.WriteEntryToDirectory(TargetPath, ExtractOptions.ExtractFullPath Or ExtractOptions.Overwrite)
+                    If IsInsideDirectory(TargetPath, reader.Entry.Key) Then
+                        reader.WriteEntryToDirectory(TargetPath, New ExtractionOptions With {.ExtractFullPath = True, .Overwrite = True})
                     End If
 
                 End While
@@ -78,7 +78,7 @@ Public Class i68RARManager
         Try
 
             Using stream = IO.File.OpenRead(ArchiveName)
-                Dim reader As IReader = SharpCompress.Reader.ReaderFactory.Open(stream, Options.KeepStreamsOpen)
+                Dim reader As IReader = SharpCompress.Readers.ReaderFactory.Open(stream, New ReaderOptions With {.LeaveStreamOpen = True})
 
                 If IsNothing(TargetPath) Then
                     TargetPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\temp"
@@ -88,8 +88,8 @@ Public Class i68RARManager
 
                     If Not reader.Entry.IsDirectory Then
 
-                        If InStr(reader.Entry.FilePath.ToLower, filterstring.ToLower) AndAlso IsInsideDirectory(TargetPath, reader.Entry.FilePath) Then reader.WriteEntryToDirectory(TargetPath, _
-                               ExtractOptions.ExtractFullPath Or ExtractOptions.Overwrite)
+                        If InStr(reader.Entry.Key.ToLower, filterstring.ToLower) AndAlso IsInsideDirectory(TargetPath, reader.Entry.Key) Then reader.WriteEntryToDirectory(TargetPath, _
+                               New ExtractionOptions With {.ExtractFullPath = True, .Overwrite = True})
 
                     End If
 
@@ -133,13 +133,13 @@ Public Class i68RARManager
         Try
 
             Using stream = File.OpenRead(ArchiveName)
-                Dim reader As IReader = SharpCompress.Reader.ReaderFactory.Open(stream, Options.KeepStreamsOpen)
+                Dim reader As IReader = SharpCompress.Readers.ReaderFactory.Open(stream, New ReaderOptions With {.LeaveStreamOpen = True})
 
                 While reader.MoveToNextEntry()
 
                     If Not reader.Entry.IsDirectory Then
 
-                        FileList.Add(reader.Entry.FilePath)
+                        FileList.Add(reader.Entry.Key)
 
                     End If
 

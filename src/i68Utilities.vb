@@ -350,7 +350,7 @@ Public Module i68Utilities
     ''' mywindow is late-bound and needs Handle, Width and Height members, as a Form or Control has.
     ''' Like ExecuteDosCommand, this waits until the console ends.
     ''' </summary>
-    Public Function StartDosProcess(programname As String, workingpath As String, mywindow) As Boolean
+    Public Function StartDosProcess(programname As String, workingpath As String, mywindow As Object) As Boolean
         Dim pro As New Process()
         pro.StartInfo.FileName = "cmd.exe"
         pro.StartInfo.WindowStyle = ProcessWindowStyle.Normal
@@ -518,7 +518,7 @@ Public Module i68Utilities
                 Return False
             End Try
         Next
-        For Each Dir In dirs
+        For Each Dir As IO.DirectoryInfo In dirs
             Try
                 RemoveReadOnlyAttribute(Dir.FullName)
             Catch ex As Exception
@@ -545,7 +545,7 @@ Public Module i68Utilities
                 Return False
             End Try
         Next
-        For Each Dir In dirs
+        For Each Dir As IO.DirectoryInfo In dirs
             Try
                 RemoveSystemAttribute(Dir.FullName)
             Catch ex As Exception
@@ -759,7 +759,7 @@ Public Module i68Utilities
                                                  My.Computer.FileSystem.SpecialDirectories.Desktop.ToString(),
                                                  My.Computer.FileSystem.SpecialDirectories.MyDocuments})
 
-        For Each str In SpecialFolderList
+        For Each str As String In SpecialFolderList
             Dim dInfo As New DirectoryInfo(str)
             Try
                 For Each fi As FileInfo In dInfo.EnumerateFiles
