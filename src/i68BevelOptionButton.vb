@@ -361,7 +361,7 @@ Public Class i68BevelOptionButton
     <Description("The text of the button.")>
     Public Overrides Property Text() As String
         Get
-            Return _Text
+            Return If(_Text, "")
         End Get
         Set(ByVal value As String)
             Me._Text = value

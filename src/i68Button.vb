@@ -859,7 +859,7 @@ Public Overridable Property BorderStyle As BorderStyles
 	<Description("The text of the button.")> _
 	Public Overrides Property [Text] As String
 		Get
-			Return _Text
+			Return If(_Text, "")
 		End Get
 		Set(ByVal value As String)
 			' Kept in its own field; the base Text is not set.

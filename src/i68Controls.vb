@@ -171,6 +171,8 @@ Public Class i68Label
         Refresh()
     End Sub
     Public Sub SetAlignement()
+        ' Mono's Label constructor sets TextAlign before the field initializers have run.
+        If TextAlignFormat Is Nothing Then Exit Sub
         Select Case _TextAlign
             Case System.Drawing.ContentAlignment.TopLeft
                 TextAlignFormat.Alignment = StringAlignment.Near

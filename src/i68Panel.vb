@@ -573,5 +573,12 @@ Public Class i68Panel
     ''' </summary>
     <Browsable(False)>
     Public Overrides Property BackgroundImage As Image
+        Get
+            Return MyBase.BackgroundImage
+        End Get
+        Set(value As Image)
+            MyBase.BackgroundImage = value
+        End Set
+    End Property
 #End Region
 End Class
