@@ -372,7 +372,9 @@ Public Class i68ActiveButton
 
 
     Private Sub SetDefaultControlStyles()
-        SetStyle(ControlStyles.DoubleBuffer, True)
+        ' Mono double-buffers on this style alone and its buffer covers what is drawn through
+        ' Graphics.FromHwnd, so the style is left off there.
+        SetStyle(ControlStyles.DoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
         ' With this off, background and foreground are painted in separate messages, so
         ' OnPaintBackground runs on its own.
         SetStyle(ControlStyles.AllPaintingInWmPaint, False)

@@ -30,7 +30,9 @@ Public Class i68BevelOptionButton
     Private Sub SetDefaultControlStyles()
 
         'Here we set the default Control styles for this 'special' control
-        Me.SetStyle(ControlStyles.DoubleBuffer, True)
+        ' Mono double-buffers on this style alone and its buffer covers what is drawn through
+        ' Graphics.FromHwnd, so the style is left off there.
+        Me.SetStyle(ControlStyles.DoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
         ' With this off, the background is painted separately from the foreground. The border and
         ' text are drawn in OnPaintBackground, not OnPaint.
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint, False)

@@ -445,7 +445,9 @@ Public Class i68Button
 	End Sub
 
 	Private Sub SetDefaultControlStyles()
-		SetStyle(ControlStyles.DoubleBuffer, True)
+		' Mono double-buffers on this style alone and its buffer covers what is drawn through
+		' Graphics.FromHwnd, so the style is left off there.
+		SetStyle(ControlStyles.DoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
 		SetStyle(ControlStyles.AllPaintingInWmPaint, False)
 		' Borders and image placement depend on the size, so the whole control is repainted on
 		' resize.

@@ -50,7 +50,9 @@ Public Class i68Navigator
     ''' SupportsTransparentBackColor is already on.
     ''' </summary>
     Private Sub SetDefaultControlStyles()
-        SetStyle(ControlStyles.DoubleBuffer, True)
+        ' Mono double-buffers on this style alone and its buffer covers what is drawn through
+        ' Graphics.FromHwnd, so the style is left off there.
+        SetStyle(ControlStyles.DoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
         SetStyle(ControlStyles.AllPaintingInWmPaint, False)
         SetStyle(ControlStyles.ResizeRedraw, True)
         SetStyle(ControlStyles.UserPaint, True)

@@ -68,8 +68,10 @@ Public Class i68Panel
     Private Sub SetDefaultControlStyles()
         ' These paint styles reduce flicker during the frequent repaints caused by hover and
         ' animation.
-        SetStyle(ControlStyles.DoubleBuffer, True)
-        SetStyle(ControlStyles.OptimizedDoubleBuffer, True)
+        ' Mono double-buffers on these styles alone and its buffer covers what is drawn through
+        ' Graphics.FromHwnd, so they are left off there.
+        SetStyle(ControlStyles.DoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
+        SetStyle(ControlStyles.OptimizedDoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
         SetStyle(ControlStyles.AllPaintingInWmPaint, True)
         SetStyle(ControlStyles.ResizeRedraw, True)
         SetStyle(ControlStyles.UserPaint, True)

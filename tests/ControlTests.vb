@@ -1,0 +1,185 @@
+Imports System.Drawing
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>Controls of U1–U8, U10 and U13, built as a tool's designer code builds them and
+''' driven through real pointer and key events.</summary>
+<Collection("UI")>
+Public Class ControlTests
+    <Fact>
+    Public Sub FlatButtonPaintsHoversClicksAndGraysOut()
+        Dim framed As New i68Button With {.Location = New Point(10, 80), .Size = New Size(100, 40),
+            .BorderStyle = i68Button.BorderStyles.Solid, .BorderSize = 3, .BorderColor = Color.Blue}
+        Dim btn As New i68DarkButton With {.Location = New Point(10, 10), .Size = New Size(200, 50), .Text = "WWWW",
+            .Font = New Font("DejaVu Sans", 18), .ForeColor = Color.Red, .DisabledMode = i68Button.DisabledModes.Full}
+        Dim clicks = 0
+        AddHandler btn.Click, Sub() clicks += 1
+        Dim f = Host(btn, framed)
+        Run(f, Sub()
+            Assert.True(Count(Grab(btn), btn.ForeColor) > 50)
+            Assert.True(Count(Grab(framed), Color.Blue) > 300)
+            MoveTo(btn)
+            Assert.Equal(btn.HoverBackColor, btn.BackColor)
+            Assert.Equal(btn.HoverForeColor, btn.ForeColor)
+            Click(btn)
+            Assert.Equal(1, clicks)
+            Press(KeyReturn)
+            Assert.Equal(2, clicks)
+            MoveTo(f, 350, 250)
+            Assert.Equal(Color.Red, btn.ForeColor)
+            Ui(Sub() btn.Enabled = False)
+            Assert.NotEqual(Color.Red, btn.ForeColor)
+            Assert.Equal(0, Count(Grab(btn), Color.Red))
+            Ui(Sub() btn.Enabled = True)
+            Assert.True(Count(Grab(btn), Color.Red) > 50)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ArrowButtonShowsItsDirection()
+        Dim arrow As New i68DarkArrowButton With {.Location = New Point(10, 10), .ForeColor = Color.Red}
+        Dim changes = 0, clicks = 0
+        AddHandler arrow.ArrowDirectionChanged, Sub() changes += 1
+        AddHandler arrow.Click, Sub() clicks += 1
+        Dim f = Host(arrow)
+        Run(f, Sub()
+            Dim left = Grab(arrow)
+            Ui(Sub() arrow.ArrowDirection = i68ArrowButton.ArrowDirections.Up)
+            Assert.Equal("▲", arrow.Text)
+            Assert.Equal(1, changes)
+            Dim up = Grab(arrow)
+            Assert.True(Count(up, Color.Red) > 10)
+            Assert.NotEqual(Count(left, Color.Red), Count(up, Color.Red))
+            Click(arrow)
+            Assert.Equal(1, clicks)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TrioButtonCyclesItsOptions()
+        Dim trio As New i68TrioButton With {.Location = New Point(10, 10), .IsThirdOptionEnabled = True,
+            .TextFirstOption = "one", .TextSecondOption = "two", .TextThirdOption = "three", .BackColorSecondOption = Color.Green}
+        Dim changes = 0
+        AddHandler trio.ActiveOptionChanged, Sub() changes += 1
+        Dim f = Host(trio)
+        Run(f, Sub()
+            Assert.Equal("one", trio.Text)
+            Click(trio)
+            Assert.Equal(i68TrioButton.Options.Second, trio.ActiveOption)
+            Assert.Equal("two", trio.Text)
+            MoveTo(f, 350, 250)
+            Assert.Equal(Color.Green, trio.BackColor)
+            Assert.True(Count(Grab(trio), Color.Green) > 1000)
+            Ui(Sub() trio.Focus())
+            Press(KeyReturn)
+            Assert.Equal("three", trio.Text)
+            Click(trio)
+            Assert.Equal(i68TrioButton.Options.First, trio.ActiveOption)
+            Assert.Equal(3, changes)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RadioButtonsCheckOneAtATime()
+        Dim r1 As New i68RadioButton With {.Location = New Point(10, 10), .Size = New Size(200, 40), .CheckedColor = Color.Lime,
+            .Text = "first", .Font = New Font("DejaVu Sans", 16)}
+        Dim r2 As New i68RadioButton With {.Location = New Point(10, 60), .Size = New Size(200, 40), .CheckedColor = Color.Lime,
+            .Checked = True, .Text = "second", .Font = New Font("DejaVu Sans", 16)}
+        Dim f = Host(r1, r2)
+        Run(f, Sub()
+            Assert.True(Count(Grab(r2), Color.Lime) > 100)
+            Assert.True(Count(Grab(r2), r2.ForeColor) > 100)
+            Click(r1)
+            Press(KeyReturn)
+            Assert.True(r1.Checked)
+            Assert.False(r2.Checked)
+            MoveTo(f, 350, 250)
+            Assert.True(Count(Grab(r1), Color.Lime) > 100)
+            Assert.Equal(0, Count(Grab(r2), Color.Lime))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ActiveButtonDrawsItsShapeAndToggles()
+        Dim btn As New i68ActiveButton With {.Location = New Point(10, 10), .Size = New Size(120, 80), .ButtonStyle = i68ActiveButton.ButtonStyles.Ellipse,
+            .ButtonColor = Color.Green, .IsCheckable = True, .Text = "OK", .ForeColor = Color.Red, .Font = New Font("DejaVu Sans", 18)}
+        Dim clicks = 0
+        AddHandler btn.Click, Sub() clicks += 1
+        Dim f = Host(btn)
+        Run(f, Sub()
+            Dim shot = Grab(btn)
+            Assert.True(Count(shot, Color.Red) > 20)
+            Assert.Equal(Color.Green.ToArgb(), shot.GetPixel(30, 40).ToArgb())
+            Assert.NotEqual(Color.Green.ToArgb(), shot.GetPixel(2, 2).ToArgb())
+            Click(btn)
+            Assert.Equal(1, clicks)
+            Assert.True(btn.IsSelected)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub BevelButtonTogglesSelection()
+        Dim btn As New i68BevelOptionButton With {.Location = New Point(10, 10), .Size = New Size(160, 50), .UnselectedBackColor = Color.Gray,
+            .SelectedBackColor = Color.Green, .Text = "WWW", .ForeColor = Color.Red, .Font = New Font("DejaVu Sans", 18)}
+        Dim f = Host(btn)
+        Run(f, Sub()
+            Assert.True(Count(Grab(btn), Color.Red) > 50)
+            Click(btn)
+            Assert.True(btn.IsSelected)
+            MoveTo(f, 350, 250)
+            Assert.Equal(Color.Green, btn.BackColor)
+            Assert.True(Count(Grab(btn), Color.Green) > 1000)
+            Click(btn)
+            Assert.False(btn.IsSelected)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LabelDrawsShadowChecksAndFlashes()
+        Dim lbl As New i68Label With {.Location = New Point(10, 10), .Size = New Size(250, 50), .Text = "WWWW", .ForeColor = Color.Red,
+            .ShadowColor = Color.Blue, .IsCheckable = True, .CheckedForeColor = Color.Lime, .TextAlign = ContentAlignment.MiddleCenter}
+        Dim changes = 0
+        AddHandler lbl.CheckedChanged, Sub() changes += 1
+        Dim f = Host(lbl)
+        Run(f, Sub()
+            Dim shot = Grab(lbl)
+            Assert.True(Count(shot, Color.Red) > 50)
+            Assert.True(Count(shot, Color.FromArgb(166, 166, 255)) > 10)
+            Click(lbl)
+            Assert.True(lbl.Checked)
+            Assert.Equal(1, changes)
+            MoveTo(f, 350, 250)
+            Assert.True(Count(Grab(lbl), Color.Lime) > 50)
+            Dim seenHidden = False
+            Ui(Sub() lbl.IsFlashing = True)
+            For i = 1 To 20
+                Thread.Sleep(50)
+                If Not lbl.Visible Then seenHidden = True
+            Next
+            Ui(Sub() lbl.IsFlashing = False)
+            Thread.Sleep(600)
+            Assert.True(seenHidden)
+            Assert.True(lbl.Visible)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TextBoxesFrameAndFilterKeys()
+        Dim box As New i68TextBox With {.Location = New Point(20, 20), .Size = New Size(150, 24), .BorderColor = Color.Red,
+            .BorderMode = i68TextBox.BorderStyles.FixedBold}
+        Dim digits As New i68MaskedTextBox With {.Location = New Point(20, 80), .Size = New Size(150, 24), .MaskStyle = i68MaskedTextBox.MaskStyles.NumericsOnly}
+        Dim f = Host(box, digits)
+        Run(f, Sub()
+            Dim shot = Grab(f)
+            Assert.Equal(Color.Red.ToArgb(), shot.GetPixel(18, 30).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), shot.GetPixel(172, 30).ToArgb())
+            Click(box)
+            Press(&H61)
+            Assert.Equal("a", box.Text)
+            Click(digits)
+            Press(&H61)
+            Press(&H37)
+            Assert.Equal("7", digits.Text)
+               End Sub)
+    End Sub
+End Class

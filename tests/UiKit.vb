@@ -1,0 +1,108 @@
+Imports System.Drawing
+Imports System.Runtime.ExceptionServices
+Imports System.Runtime.InteropServices
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>Runs a window in the real message loop under Xvfb while a script on another thread
+''' sends real pointer and key events through the X server's XTEST extension, waits, and grabs
+''' what is on screen.</summary>
+Friend Module UiKit
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
+    Private Declare Function XFlush Lib "libX11.so.6" (d As IntPtr) As Integer
+    Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (d As IntPtr, sym As IntPtr) As Byte
+    Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (d As IntPtr, screen As Integer, x As Integer, y As Integer, delay As IntPtr) As Integer
+    Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (d As IntPtr, button As Integer, press As Boolean, delay As IntPtr) As Integer
+    Private Declare Function XTestFakeKeyEvent Lib "libXtst.so.6" (d As IntPtr, code As Integer, press As Boolean, delay As IntPtr) As Integer
+    Private ReadOnly Dpy As IntPtr = XOpenDisplay(IntPtr.Zero)
+    Public Const KeyReturn = &HFF0D, KeyDown = &HFF54
+    Private Failure As Exception
+    Private Current As Form
+
+    Sub New()
+        AddHandler Application.ThreadException, Sub(s, e) Failure = If(Failure, e.Exception)
+    End Sub
+
+    Function Host(ParamArray controls As Control()) As Form
+        Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0),
+                                .ClientSize = New Size(400, 300), .BackColor = Color.White}
+        f.Controls.AddRange(controls)
+        Return f
+    End Function
+
+    ''' <summary>Shows the form with Application.Run and runs the script beside it; the form is
+    ''' closed when the script ends. A failed assertion or handler fails the test.</summary>
+    Sub Run(f As Form, script As Action)
+        Current = f
+        Failure = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Thread.Sleep(400)
+                                    script()
+                                Catch ex As Exception
+                                    Failure = If(Failure, ex)
+                                End Try
+                                Ui(Sub() If Not f.IsDisposed Then f.Close())
+                            End Sub)
+        AddHandler f.Shown, Sub() t.Start()
+        Application.Run(f)
+        t.Join(5000)
+        If Failure IsNot Nothing Then ExceptionDispatchInfo.Capture(Failure).Throw()
+    End Sub
+
+    ''' <summary>Runs code on the window's thread, waiting for it.</summary>
+    Sub Ui(action As Action)
+        If Current.IsHandleCreated AndAlso Not Current.IsDisposed Then Current.Invoke(action)
+        Thread.Sleep(150)
+    End Sub
+
+    Function Ui(Of T)(fn As Func(Of T)) As T
+        Return CType(Current.Invoke(fn), T)
+    End Function
+
+    Function Grab(c As Control) As Bitmap
+        Thread.Sleep(150)
+        Dim r = Ui(Function() c.RectangleToScreen(c.ClientRectangle))
+        Dim b As New Bitmap(r.Width, r.Height)
+        Using g = Graphics.FromImage(b)
+            g.CopyFromScreen(r.Location, Point.Empty, r.Size)
+        End Using
+        Return b
+    End Function
+
+    ''' <summary>How many pixels are near the colour (within 40 summed over R, G and B).</summary>
+    Function Count(b As Bitmap, col As Color) As Integer
+        Dim n = 0
+        For y = 0 To b.Height - 1
+            For x = 0 To b.Width - 1
+                Dim p = b.GetPixel(x, y)
+                If Math.Abs(CInt(p.R) - col.R) + Math.Abs(CInt(p.G) - col.G) + Math.Abs(CInt(p.B) - col.B) < 40 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    Sub MoveTo(c As Control, Optional x As Integer = -1, Optional y As Integer = -1)
+        Dim p = Ui(Function() c.PointToScreen(New Point(If(x < 0, c.Width \ 2, x), If(y < 0, c.Height \ 2, y))))
+        XTestFakeMotionEvent(Dpy, -1, p.X, p.Y, IntPtr.Zero)
+        XFlush(Dpy)
+        Thread.Sleep(250)
+    End Sub
+
+    Sub Click(c As Control, Optional x As Integer = -1, Optional y As Integer = -1)
+        MoveTo(c, x, y)
+        XTestFakeButtonEvent(Dpy, 1, True, IntPtr.Zero)
+        XTestFakeButtonEvent(Dpy, 1, False, IntPtr.Zero)
+        XFlush(Dpy)
+        Thread.Sleep(500)
+    End Sub
+
+    ''' <summary>Presses and releases one key, given by its X keysym.</summary>
+    Sub Press(keysym As Integer)
+        Dim code = XKeysymToKeycode(Dpy, New IntPtr(keysym))
+        XTestFakeKeyEvent(Dpy, code, True, IntPtr.Zero)
+        XTestFakeKeyEvent(Dpy, code, False, IntPtr.Zero)
+        XFlush(Dpy)
+        Thread.Sleep(500)
+    End Sub
+End Module
