@@ -182,4 +182,68 @@ Public Class ControlTests
             Assert.Equal("7", digits.Text)
                End Sub)
     End Sub
+
+    Private Shared Function Solid(col As Color) As Bitmap
+        Dim b As New Bitmap(20, 20)
+        Using g = Graphics.FromImage(b)
+            g.Clear(col)
+        End Using
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub PanelsShowBorderImageHoverAndAnimation()
+        Dim panel As New i68Panel With {.Location = New Point(10, 10), .Size = New Size(100, 80), .BorderStyle = i68Panel.BorderStyles.Solid,
+            .BorderSize = 3, .BorderColor = Color.Red, .HoverBackColor = Color.Blue, .BackImage = Solid(Color.Lime), .Opacity = 100,
+            .AnimationClick = i68Panel.Animations.Inflateall}
+        Dim dark As New i68DarkActivePanel With {.Location = New Point(150, 10), .Size = New Size(200, 120), .BackImage = Solid(Color.Lime)}
+        Dim options = 0
+        AddHandler dark.ActiveOptionChanged, Sub() options += 1
+        Dim f = Host(panel, dark)
+        Run(f, Sub()
+            Dim shot = Grab(panel)
+            Assert.Equal(Color.Red.ToArgb(), shot.GetPixel(1, 40).ToArgb())
+            Assert.Equal(Color.Lime.ToArgb(), shot.GetPixel(50, 40).ToArgb())
+            Dim faded = Grab(dark).GetPixel(100, 30)
+            Assert.NotEqual(Color.Lime.ToArgb(), faded.ToArgb())
+            Assert.True(faded.G > faded.R + 60)
+            MoveTo(dark, 100, 30)
+            Assert.True(Grab(dark).GetPixel(100, 30).G > faded.G)
+            Click(dark.optionbutton)
+            Assert.Equal(i68TrioButton.Options.Second, dark.ActiveOption)
+            Assert.Equal(1, options)
+            MoveTo(panel)
+            Assert.Equal(Color.Blue, panel.BackColor)
+            Ui(Sub() panel.Focus())
+            Dim before = panel.Bounds, widest = 0
+            Press(KeyReturn, 0)
+            For i = 1 To 50
+                widest = Math.Max(widest, panel.Width)
+                Thread.Sleep(10)
+            Next
+            Assert.True(widest > before.Width)
+            Assert.Equal(before, panel.Bounds)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NavigatorsPageThroughObjects()
+        Dim nav As New i68NavigatorPlus With {.Location = New Point(10, 10), .ObjectsCount = 3, .CurrentObject = 1}
+        Dim changes = 0, edits = 0
+        AddHandler nav.CurrentObjectChanged, Sub() changes += 1
+        AddHandler nav.EditButtonClick, Sub() edits += 1
+        Dim f = Host(nav)
+        Run(f, Sub()
+            Click(nav.rightarrowButton)
+            Assert.Equal(2, nav.CurrentObject)
+            Assert.True(nav.objectButton2.Checked)
+            Click(nav.objectButton3)
+            Assert.Equal(3, nav.CurrentObject)
+            Click(nav.leftarrowButton)
+            Assert.Equal(2, nav.CurrentObject)
+            Assert.Equal(3, changes)
+            Click(nav.editButton)
+            Assert.Equal(1, edits)
+               End Sub)
+    End Sub
 End Class

@@ -30,9 +30,9 @@ Friend Module UiKit
         Return f
     End Function
 
-    ''' <summary>Shows the form with Application.Run and runs the script beside it; the form is
-    ''' closed when the script ends. A failed assertion or handler fails the test.</summary>
-    Sub Run(f As Form, script As Action)
+    ''' <summary>Shows the form with Application.Run, or as a dialog, and runs the script beside
+    ''' it; the form is closed when the script ends. A failed assertion or handler fails the test.</summary>
+    Function Run(f As Form, script As Action, Optional modal As Boolean = False) As DialogResult
         Current = f
         Failure = Nothing
         Dim t As New Thread(Sub()
@@ -42,13 +42,15 @@ Friend Module UiKit
                                 Catch ex As Exception
                                     Failure = If(Failure, ex)
                                 End Try
-                                Ui(Sub() If Not f.IsDisposed Then f.Close())
+                                Ui(Sub() If f.Visible Then f.Close())
                             End Sub)
         AddHandler f.Shown, Sub() t.Start()
-        Application.Run(f)
+        Dim result = DialogResult.None
+        If modal Then result = f.ShowDialog() Else Application.Run(f)
         t.Join(5000)
         If Failure IsNot Nothing Then ExceptionDispatchInfo.Capture(Failure).Throw()
-    End Sub
+        Return result
+    End Function
 
     ''' <summary>Runs code on the window's thread, waiting for it.</summary>
     Sub Ui(action As Action)
@@ -98,11 +100,11 @@ Friend Module UiKit
     End Sub
 
     ''' <summary>Presses and releases one key, given by its X keysym.</summary>
-    Sub Press(keysym As Integer)
+    Sub Press(keysym As Integer, Optional wait As Integer = 500)
         Dim code = XKeysymToKeycode(Dpy, New IntPtr(keysym))
         XTestFakeKeyEvent(Dpy, code, True, IntPtr.Zero)
         XTestFakeKeyEvent(Dpy, code, False, IntPtr.Zero)
         XFlush(Dpy)
-        Thread.Sleep(500)
+        Thread.Sleep(wait)
     End Sub
 End Module

@@ -1,0 +1,44 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+
+''' <summary>U11: the dialog base and the pick-from-list dialog, shown modally.</summary>
+<Collection("UI")>
+Public Class DialogTests
+    Private Shared Function ButtonOf(dlg As Form, caption As String) As i68Button
+        Return dlg.Controls.OfType(Of i68Button)().Single(Function(b) b.Text = caption)
+    End Function
+
+    <Fact>
+    Public Sub DialogBoxReturnsTheClickedButton()
+        Dim dlg As New i68DialogBox("Question")
+        Dim result = Run(dlg, Sub()
+                                  Dim shot = Grab(dlg)
+                                  Assert.Equal(dlg.LightColor.ToArgb(), shot.GetPixel(1, 200).ToArgb())
+                                  Assert.Equal(dlg.DarkColor.ToArgb(), shot.GetPixel(dlg.Width - 2, 200).ToArgb())
+                                  Assert.True(Count(shot, dlg.DarkColor) > 1000)
+                                  Click(ButtonOf(dlg, "Cancel"))
+                              End Sub, modal:=True)
+        Assert.Equal(DialogResult.Cancel, result)
+        dlg = New i68DialogBox()
+        result = Run(dlg, Sub()
+                              Ui(Sub() ButtonOf(dlg, "Ok").Focus())
+                              Press(KeyReturn)
+                          End Sub, modal:=True)
+        Assert.Equal(DialogResult.OK, result)
+    End Sub
+
+    <Fact>
+    Public Sub SelectionBoxReturnsThePickedIndex()
+        Dim dlg As New i68SelectionBox("Pick a team", New List(Of String) From {"Inter", "Milan", "Roma"})
+        Dim result = Run(dlg, Sub()
+                                  Dim combo = dlg.Controls.OfType(Of ComboBox)().Single()
+                                  Assert.Equal("Inter", combo.Text)
+                                  Ui(Sub() combo.Focus())
+                                  Press(KeyDown)
+                                  Assert.Equal(1, dlg.CurrentIndex)
+                                  Click(ButtonOf(dlg, "Ok"))
+                              End Sub, modal:=True)
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal(1, dlg.CurrentIndex)
+    End Sub
+End Class
