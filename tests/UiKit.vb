@@ -10,6 +10,7 @@ Imports System.Windows.Forms
 Friend Module UiKit
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
     Private Declare Function XFlush Lib "libX11.so.6" (d As IntPtr) As Integer
+    Private Declare Function XSetInputFocus Lib "libX11.so.6" (d As IntPtr, w As IntPtr, revert As Integer, time As IntPtr) As Integer
     Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (d As IntPtr, sym As IntPtr) As Byte
     Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (d As IntPtr, screen As Integer, x As Integer, y As Integer, delay As IntPtr) As Integer
     Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (d As IntPtr, button As Integer, press As Boolean, delay As IntPtr) As Integer
@@ -37,6 +38,8 @@ Friend Module UiKit
         Failure = Nothing
         Dim t As New Thread(Sub()
                                 Try
+                                    XTestFakeMotionEvent(Dpy, -1, 1000, 800, IntPtr.Zero)
+                                    XFlush(Dpy)
                                     Thread.Sleep(400)
                                     script()
                                 Catch ex As Exception
@@ -99,9 +102,10 @@ Friend Module UiKit
         Thread.Sleep(500)
     End Sub
 
-    ''' <summary>Presses and releases one key, given by its X keysym.</summary>
+    ''' <summary>Presses and releases one key, given by its X keysym, in the current window.</summary>
     Sub Press(keysym As Integer, Optional wait As Integer = 500)
         Dim code = XKeysymToKeycode(Dpy, New IntPtr(keysym))
+        XSetInputFocus(Dpy, Ui(Function() Current.Handle), 1, IntPtr.Zero)
         XTestFakeKeyEvent(Dpy, code, True, IntPtr.Zero)
         XTestFakeKeyEvent(Dpy, code, False, IntPtr.Zero)
         XFlush(Dpy)
