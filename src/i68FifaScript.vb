@@ -126,7 +126,7 @@ Public Class i68FifaScript
                         result = CloneKitFromOtherTeam(scriptcommand.ParameterList)
                     Case "SetKitCollar"
                         result = SetKitCollar(scriptcommand.ParameterList)
-                    Case "SetKitColors"
+                    Case "SetKitColors", "SetTeamKitColors"
                         result = SetKitColors(scriptcommand.ParameterList)
                     Case "SetJerseyNameColor"
                         result = SetJerseyNameColor(scriptcommand.ParameterList)
@@ -144,6 +144,7 @@ Public Class i68FifaScript
                     Case "SetTeamManager", "SetManagerNames"
                         result = SetTeamManager(scriptcommand.ParameterList)
                     Case "SetTeamPrestige"
+                        result = SetTeamPrestige(scriptcommand.ParameterList)
                     Case "SetTeamStadiumName", "SetStadiumName"
                         result = SetTeamStadiumName(scriptcommand.ParameterList)
                     Case "AssignTeamStadium"
@@ -351,7 +352,7 @@ Public Class i68FifaScript
         Return True
     End Function
     ''' <summary>
-    ''' Sets the 30-character display name of a tournament found by its short name, stored under
+    ''' Sets the 30-character display name of a league found by its short name, stored under
     ''' LeagueName_Abbr15_ plus its id. The name is updated when the key exists and created
     ''' otherwise.
     ''' </summary>
@@ -359,7 +360,7 @@ Public Class i68FifaScript
         Try
             Dim shortname As String = ParameterList(0)
             Dim longname As String = ParameterList(1)
-            Dim league As New i68FifaTournament
+            Dim league As New i68FifaLeague
             If Not league.Search(shortname) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("lega non riconoscuta o inesistente")
@@ -924,6 +925,7 @@ Public Class i68FifaScript
                 Else
                     i68FifaForm.Logger.WriteLine("invalid value for collar type")
                 End If
+                Return False
             End If
 
 
@@ -1209,7 +1211,7 @@ Public Class i68FifaScript
             Dim swtname As String = ParameterList(0)
             Dim [or] As Integer = Val(ParameterList(1))
 
-            Dim iteam As New i68FifaTeam
+            Dim iteam As New i68FifaPlayer
             If Not iteam.Search(swtname) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("calciatore non riconoscuto o inesistente")
@@ -1226,6 +1228,7 @@ Public Class i68FifaScript
             dv.RowStateFilter = DataViewRowState.CurrentRows
             dv.RowFilter = "playerid=" & iteam.ID.ToString
             If dv.Count > 0 Then
+                dv(0)("overallrating") = [or]
             End If
             servicetable.DataTable.AcceptChanges()
             i68FifaManager.MainDatabase.GetTable("players").ConvertFromDataTable(servicetable.DataTable)
@@ -1436,6 +1439,38 @@ Public Class i68FifaScript
         End Try
     End Function
     ''' <summary>
+    ''' Sets the team's domestic and international prestige, as SetTeamBudget sets its budget.
+    ''' </summary>
+    Public Function SetTeamPrestige(ParameterList() As String) As Boolean
+        Try
+            Dim team As New i68FifaTeam
+            If Not team.Search(ParameterList(0)) Then
+                If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
+                    i68FifaForm.Logger.WriteLine("squadra non riconoscuta o inesistente")
+                Else
+                    i68FifaForm.Logger.WriteLine("team not found")
+                End If
+                Return False
+            End If
+            Dim servicetable As New i68FifaTable
+            servicetable.DataTable = i68FifaManager.MainDatabase.GetTable("teams").ConvertToDataTable()
+            Dim dv As New DataView(servicetable.DataTable)
+            dv.Sort = "teamid"
+            dv.RowStateFilter = DataViewRowState.CurrentRows
+            dv.RowFilter = "teamid=" & team.ID.ToString
+            If dv.Count > 0 Then
+                dv(0)("domesticprestige") = Trim(ParameterList(1))
+                dv(0)("internationalprestige") = Trim(ParameterList(2))
+            End If
+            servicetable.DataTable.AcceptChanges()
+            i68FifaManager.MainDatabase.GetTable("teams").ConvertFromDataTable(servicetable.DataTable)
+            i68FifaManager.IsMainDBChanged = True
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+    ''' <summary>
     ''' Names longer than 26 characters are cut to 26. The empty or numeric check runs only when
     ''' neither name had to be cut.
     ''' </summary>
@@ -1578,7 +1613,7 @@ Public Class i68FifaScript
 
     ''' <summary>
     ''' Merges an imported table into the local database. Rows match on the key column alone, and
-    ''' the key value goes unquoted into the filter, so it must be numeric.
+    ''' the key value goes quoted into the filter, so a string key such as stringid matches too.
     ''' </summary>
     Public Function MergeLocalTable(ByVal servicetable As i68FifaTable, ByVal canadd As Boolean, ByVal canoverwrite As Boolean) As String
         Dim addedrecords As Integer = 0
@@ -1592,7 +1627,7 @@ Public Class i68FifaScript
         Dim targetdataview As New DataView(target.DataTable)
         targetdataview.Sort = keycolumn
         For Each original As DataRow In originals
-            targetdataview.RowFilter = keycolumn & " = " & original(keycolumn)
+            targetdataview.RowFilter = keycolumn & " = '" & Replace(original(keycolumn), "'", "''") & "'"
             targetdataview.RowStateFilter = DataViewRowState.CurrentRows
             If targetdataview.Count < 1 Then
                 'not found, must add it

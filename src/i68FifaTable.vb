@@ -322,6 +322,8 @@ Public Class i68FifaTable
                 Dim dc As New DataColumn(ScriptTokens(i))
                 DataTable.Columns.Add(dc)
             Next i
+            ' The table takes the file's name, which the merge reads as the table name.
+            DataTable.TableName = Path.GetFileNameWithoutExtension(fullfilename)
 
             DataTable.Clear()
             DataTable.BeginLoadData()
