@@ -80,5 +80,113 @@ Public Class DatabaseTests
             RemoveHandler i68FifaManager.FifaDatabasesUpdated, onUpdated
         End Try
     End Sub
+    <Fact>
+    Public Sub ImportsTableFile()
+        Dim game As String = Fifa14Installation.Prepare()
+        Dim columns = i68FifaManager.MainDatabase.GetTable("players").ConvertToDataTable().Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName)
+        Dim players = Fifa14Installation.DropFile("players.txt", Encoding.Unicode, String.Join(vbTab, columns),
+            String.Join(vbTab, "301 1 4 0 4 25 0 0 0 66".Split()), String.Join(vbTab, "302 3 2 0 2 3 7 0 0 61".Split()))
+        Assert.True(i68FifaManager.DetectDataFile(players))
+        Assert.True(players.IsMainDBTableFile)
+        Assert.False(players.IsUnknownFile)
+        Assert.True(i68FifaManager.ImportTableFile(players))
+        Assert.True(i68FifaManager.IsMainDBChanged)
+        Assert.Equal({301, 302}, Fifa14Installation.Rows("players", "").Select(Function(r) CInt(r("playerid"))))
+        Assert.Equal(7, Fifa14Installation.Rows("players", "playerid=302")(0)("preferredposition2"))
+
+        Dim strings = Fifa14Installation.DropFile("LanguageStrings.txt", Encoding.Unicode, "hashid" & vbTab & "stringid" & vbTab & "sourcetext")
+        Assert.True(i68FifaManager.DetectDataFile(strings))
+        Assert.True(strings.IsLocalDBTableFile)
+    End Sub
+
+    <Fact>
+    Public Sub MergesTableFiles()
+        Fifa14Installation.Prepare()
+        Dim managers = Fifa14Installation.DropFile("manager.txt", Encoding.Unicode, "teamid" & vbTab & "firstname" & vbTab & "surname",
+            "101" & vbTab & "Karl" & vbTab & "Brandt", "104" & vbTab & "Luca" & vbTab & "Neri")
+        Dim table As New i68FifaTable With {.TableFile = managers.FileInfo}
+        Assert.True(table.Load(managers.SourceFullName))
+        Dim highRisk As Boolean = False
+        Assert.True(table.IsMergeable(highRisk))
+        Assert.False(highRisk)
+        Assert.True(table.Merge(i68FifaManager.MergingModes.AddOverwrite))
+        Assert.True(i68FifaManager.IsMainDBChanged)
+        Assert.Equal("Brandt", Fifa14Installation.Rows("manager", "teamid=101")(0)("surname"))
+        Assert.Equal("Neri", Fifa14Installation.Rows("manager", "teamid=104")(0)("surname"))
+        Assert.Equal(4, Fifa14Installation.Rows("manager", "").Length)
+
+        Dim strings = Fifa14Installation.DropFile("LanguageStrings.txt", Encoding.Unicode, "hashid" & vbTab & "stringid" & vbTab & "sourcetext",
+            "0" & vbTab & "TeamName_104" & vbTab & "Borgo Nuova")
+        Dim local As New i68FifaTable With {.TableFile = strings.FileInfo}
+        Assert.True(local.Load(strings.SourceFullName))
+        Assert.True(local.Merge(i68FifaManager.MergingModes.Overwrite))
+        Assert.True(i68FifaManager.IsLocalDBChanged)
+        Assert.Equal("Borgo Nuova", Fifa14Installation.Rows("LanguageStrings", "stringid='TeamName_104'", True)(0)("sourcetext"))
+    End Sub
+
+    <Fact>
+    Public Sub DetectsDatabasePlatform()
+        Dim game As String = Fifa14Installation.Prepare()
+        Dim pc As New i68FifaFile With {.FileInfo = New FileInfo(game & "/Game/data/db/fifa_ng_db.db"), .SourceFullName = game & "/Game/data/db/fifa_ng_db.db", .IsUnknownFile = True}
+        Assert.True(i68FifaManager.DetectDataFile(pc))
+        Assert.True(pc.IsDBFile)
+        Assert.False(pc.IsUnknownFile)
+
+        ' An Xbox 360 database: the header (here after three other bytes) has 1 as its fifth byte.
+        Dim bytes As Byte() = New Byte() {7, 7, 7}.Concat(File.ReadAllBytes(pc.SourceFullName)).ToArray()
+        bytes(3 + 4) = 1
+        File.WriteAllBytes(game & "/xbox.db", bytes)
+        Dim xbox As New i68FifaFile With {.FileInfo = New FileInfo(game & "/xbox.db"), .SourceFullName = game & "/xbox.db", .IsUnknownFile = True}
+        Assert.True(i68FifaManager.DetectDataFile(xbox))
+        Assert.True(xbox.IsDBFile)
+        Assert.True(xbox.IsUnknownFile)
+    End Sub
+
+    <Fact>
+    Public Sub FindsEntities()
+        Fifa14Installation.Prepare()
+        Dim team As New i68FifaTeam
+        Assert.True(team.Search("102")) : Assert.Equal(102, team.ID)
+        Assert.True(team.Search("FC Adler Nordstadt")) : Assert.Equal(101, team.ID)
+        Assert.True(team.Search("Borgo")) : Assert.Equal(104, team.ID)
+        Assert.True(team.Search("Real Sur")) : Assert.Equal(103, team.ID)
+        Assert.False(New i68FifaTeam().Search("Atlantis"))
+        Dim player As New i68FifaPlayer
+        Assert.True(player.Search("203")) : Assert.Equal(203, player.ID)
+        Assert.True(player.Search("Keller.Jonas")) : Assert.Equal(202, player.ID)
+        Assert.True(player.GetData())
+        Assert.Equal({"Keller Jonas", "74"}, {player.FullName, player.OverallRating.ToString()})
+        Dim name As New i68FifaName
+        Assert.True(name.Search("Ortega")) : Assert.Equal(6, name.ID)
+        Assert.True(name.Search("7")) : Assert.Equal("Tom", name.Name)
+        Dim position As New i68FifaPlayerPosition
+        Assert.True(position.Search("cdm")) : Assert.Equal(10, position.ID)
+        Assert.True(position.Search("12")) : Assert.Equal(12, position.ID)
+        Dim kit As New i68FifaKit
+        Assert.True(kit.Search("3")) : Assert.Equal(3, kit.ID)
+        Assert.True(kit.Search("104", "0", "0")) : Assert.Equal(6, kit.ID)
+        Dim stadium As New i68FifaStadium
+        Assert.True(stadium.Search("303")) : Assert.Equal(303, stadium.ID)
+        Assert.True(stadium.Search("Borgo Park")) : Assert.Equal(304, stadium.ID)
+        Assert.True(stadium.Search("Riva")) : Assert.Equal(301, stadium.ID)
+        Dim league As New i68FifaLeague
+        Assert.True(league.Search("31")) : Assert.Equal("Lega Azzurra", league.LocalDBName)
+        Assert.True(league.Search("Nord")) : Assert.Equal(13, league.ID)
+        Dim tournament As New i68FifaTournament
+        Assert.True(tournament.Search("41")) : Assert.Equal("Nordpokal", tournament.LocalDBName)
+        Assert.True(tournament.Search("Coppa")) : Assert.Equal(40, tournament.ID)
+    End Sub
+
+    <Fact>
+    Public Sub LaunchesGame()
+        Dim game As String = Fifa14Installation.Prepare()
+        Dim launches As String = game & "/Game/launches.log"
+        Assert.True(i68FifaManager.LaunchFifa(i68FifaManager.PlayModes.Offline))
+        Dim deadline As Date = Date.Now.AddSeconds(20)
+        Do Until File.Exists(launches) OrElse Date.Now > deadline
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.Equal({"started: "}, File.ReadAllLines(launches))
+    End Sub
 
 End Class
