@@ -959,7 +959,6 @@ Public Module i68Utilities
     End Sub
 
     Public Function ScrapeWebPage(url As String) As String
-        url = "http://www.rsssf.com/tablesi/ital2015.html#seriea"
         Dim str As String = ""
         Try
             Dim cred As NetworkCredential = CredentialCache.DefaultCredentials
@@ -1166,7 +1165,7 @@ Public Module i68Utilities
            String.Compare(arch, 0, "x86", 0, 3, True) = 0, 32, 64).ToString + "b"
     End Function
 
-    Public Function GetOSRunningMode() As Integer
+    Public Function GetOSRunningMode() As String
         ' RETURN A VALUE THAT INDICATES WHETHER THIS IS A 32-
         ' OR 64-BIT PROCESS
         If IntPtr.Size = 8 Then

@@ -29,4 +29,28 @@ Public Class ArchiveTests
         Assert.Equal("two", File.ReadAllText(Path.Combine(folder, "out", "readme.txt")))
     End Sub
 
+    ' A tar whose second entry climbs out of the target folder: that entry is skipped.
+    <Fact>
+    Public Sub ExtractsTarAndSkipsEntriesOutsideTarget()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "norrinix-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim tarPath = Path.Combine(folder, "pack.tar")
+        Using stream = File.Create(tarPath)
+            Using tar = SharpCompress.Writers.WriterFactory.Open(stream, SharpCompress.Common.ArchiveType.Tar, New SharpCompress.Writers.WriterOptions(SharpCompress.Common.CompressionType.None))
+                tar.Write("kits/kit_2.txt", New MemoryStream(Text.Encoding.UTF8.GetBytes("kit")), Nothing)
+                tar.Write("../escaped_kit.txt", New MemoryStream(Text.Encoding.UTF8.GetBytes("out")), Nothing)
+            End Using
+        End Using
+        Dim rar As New i68RARManager(tarPath)
+        rar.GetFileList()
+        Assert.Equal({"kits/kit_2.txt", "../escaped_kit.txt"}, rar.FileList.ToArray())
+        rar.TargetPath = Directory.CreateDirectory(Path.Combine(folder, "out")).FullName
+        Assert.True(rar.ExtractFiles("kit"))
+        Assert.Equal("kit", File.ReadAllText(Path.Combine(folder, "out", "kits", "kit_2.txt")))
+        Assert.False(File.Exists(Path.Combine(folder, "escaped_kit.txt")))
+        File.Delete(Path.Combine(folder, "out", "kits", "kit_2.txt"))
+        rar.ExtractFiles()
+        Assert.True(File.Exists(Path.Combine(folder, "out", "kits", "kit_2.txt")))
+        Assert.False(File.Exists(Path.Combine(folder, "escaped_kit.txt")))
+    End Sub
+
 End Class
