@@ -180,13 +180,28 @@ Public Class DatabaseTests
     <Fact>
     Public Sub LaunchesGame()
         Dim game As String = Fifa14Installation.Prepare()
+        Assert.True(i68FifaManager.InitializeFifaEnvironment())
+        Dim data0 As FifaLibrary.FifaBigFile = i68FifaManager.SearchFifaFile("data/db/fifa_ng_db.db")
+        Dim indexed = Function()
+                          Dim bh As New i68BHManager(data0)
+                          Assert.True(bh.ReadFile())
+                          Return {"data/db/fifa_ng_db.db", "data/db/fifa_ng_db-meta.xml"}.Select(Function(n) bh.GetReferenceIndex(bh.GetHash(n))).ToArray()
+                      End Function
         Dim launches As String = game & "/Game/launches.log"
+        Dim started = Function(count As Integer)
+                          Dim deadline As Date = Date.Now.AddSeconds(20)
+                          Do Until File.Exists(launches) AndAlso File.ReadAllLines(launches).Length >= count OrElse Date.Now > deadline
+                              Threading.Thread.Sleep(100)
+                          Loop
+                          Return File.ReadAllLines(launches)
+                      End Function
+        Assert.Equal({True, True}, indexed())
         Assert.True(i68FifaManager.LaunchFifa(i68FifaManager.PlayModes.Offline))
-        Dim deadline As Date = Date.Now.AddSeconds(20)
-        Do Until File.Exists(launches) OrElse Date.Now > deadline
-            Threading.Thread.Sleep(100)
-        Loop
-        Assert.Equal({"started: "}, File.ReadAllLines(launches))
+        Assert.Equal({False, False}, indexed())
+        Assert.Equal({"started: "}, started(1))
+        Assert.True(i68FifaManager.LaunchFifa(i68FifaManager.PlayModes.Online))
+        Assert.Equal({True, True}, indexed())
+        Assert.Equal({"started: ", "started: "}, started(2))
     End Sub
 
 End Class

@@ -97,6 +97,12 @@ Public Class ScriptTests
         Assert.Contains("SetKitCollar(Real Sur, 1, 0, 99)" & Environment.NewLine & "invalid value for collar type" & Environment.NewLine & "command not executed.", log)
         Assert.DoesNotContain("SetTeamBudget(Borgo United)", log)
 
+        ' Strings imported without their hash ids get them back from CalculateAllLanguageHashes.
+        Dim strings As DataTable = i68FifaManager.LocalDatabase.GetTable("LanguageStrings").ConvertToDataTable()
+        Dim lines = {"hashid" & vbTab & "stringid" & vbTab & "sourcetext"}.Concat(strings.Rows.Cast(Of DataRow)().Select(Function(r) "0" & vbTab & r("stringid") & vbTab & r("sourcetext")))
+        Dim import = Fifa14Installation.DropFile("LanguageStrings.txt", Encoding.Unicode, lines.ToArray())
+        Assert.True(i68FifaManager.DetectDataFile(import) AndAlso i68FifaManager.ImportTableFile(import))
+        Assert.Empty(Fifa14Installation.Rows("LanguageStrings", "hashid<>0", True))
         Assert.True(New i68FifaScript().CalculateAllLanguageHashes())
         For Each s As DataRow In Fifa14Installation.Rows("LanguageStrings", "", True)
             Assert.Equal(FifaUtil.ComputeLanguageHash(s("stringid")), s("hashid"))
