@@ -253,16 +253,16 @@ Public Module i68FifaManager
         ' marker itself is kept. For example, "C:\mods\data\x\y.rx3" becomes "data\x\y.rx3". The
         ' search is case-sensitive, and when no marker is found the full path is used for the
         ' lookup.
-        Dim myIndex As Integer = InStr(myFile.FileInfo.FullName, "data\", CompareMethod.Binary)
+        Dim myIndex As Integer = InStr(myFile.FileInfo.FullName, "data" & Path.DirectorySeparatorChar, CompareMethod.Binary)
 
         If myIndex > 0 Then
             myFilename = Mid(myFile.FileInfo.FullName, myIndex)
         Else
-            myIndex = InStr(myFile.FileInfo.FullName, "dlc\", CompareMethod.Binary)
+            myIndex = InStr(myFile.FileInfo.FullName, "dlc" & Path.DirectorySeparatorChar, CompareMethod.Binary)
             If myIndex > 0 Then
                 myFilename = Mid(myFile.FileInfo.FullName, myIndex)
             Else
-                myIndex = InStr(myFile.FileInfo.FullName, "fifasetup\", CompareMethod.Binary)
+                myIndex = InStr(myFile.FileInfo.FullName, "fifasetup" & Path.DirectorySeparatorChar, CompareMethod.Binary)
                 If myIndex > 0 Then
                     myFilename = Mid(myFile.FileInfo.FullName, myIndex)
                 End If

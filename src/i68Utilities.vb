@@ -609,7 +609,7 @@ Public Module i68Utilities
     End Function
 
     ''' <summary>
-    ''' Depth-first, case-insensitive search under startingpath. When a direct child matches,
+    ''' Depth-first, case-insensitive search under startingpath. When a folder at any depth matches,
     ''' dirname is overwritten with its full path, which begins with startingpath in lowercase. A
     ''' folder that throws counts as a miss, and the search moves on to its next sibling.
     ''' </summary>
@@ -628,7 +628,7 @@ Public Module i68Utilities
             Dim folders As String()
             folders = System.IO.Directory.GetDirectories(startingpath.ToLower)
             For Each Folder In folders
-                If SearchFolder(Folder, dirname.ToLower) Then
+                If SearchFolder(Folder, dirname) Then
                     Return True
                 End If
             Next
