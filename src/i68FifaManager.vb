@@ -1407,7 +1407,6 @@ Public Module i68FifaManager
 
         Try
 
-            Dim myfifafile0 As New i68FifaFile()
             ' The full path is first reduced to an archive name by GetFifaName. Matches are
             ' appended to the list passed in, and that same list is returned, but an exception
             ' gives Nothing instead.
@@ -1416,6 +1415,7 @@ Public Module i68FifaManager
             For Each myBigFile As FifaBigFile In FifaBigFiles
                 myFifaFile = myBigFile.GetArchivedFile(myRelativeFifaName, True)
                 If Not IsNothing(myFifaFile) Then
+                    Dim myfifafile0 As New i68FifaFile()
                     myfifafile0.SourceFullName = filename
                     myfifafile0.BigFile = myBigFile
                     myfifafile0.RelativeFifaName = myRelativeFifaName

@@ -105,7 +105,7 @@ Public Class GameArchiveTests
         Assert.EndsWith("patch.big", SearchFifaFile(GetFifaName(ball)).PhysicalName)
         Assert.Null(GetFifaFile("data/none.rx3"))
         Dim found = GetFifaFiles(kit, New List(Of i68FifaFile))
-        Assert.Equal(2, found.Count)
+        Assert.Equal(FifaBigFiles, found.Select(Function(f) f.BigFile))
         Assert.Equal("data/sceneassets/kit/kit_1_0_0.rx3", found(0).RelativeFifaName)
 
         Dim out = root & "\out"
