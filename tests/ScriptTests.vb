@@ -99,7 +99,7 @@ Public Class ScriptTests
 
         ' Strings imported without their hash ids get them back from CalculateAllLanguageHashes.
         Dim strings As DataTable = i68FifaManager.LocalDatabase.GetTable("LanguageStrings").ConvertToDataTable()
-        Dim lines = {"hashid" & vbTab & "stringid" & vbTab & "sourcetext"}.Concat(strings.Rows.Cast(Of DataRow)().Select(Function(r) "0" & vbTab & r("stringid") & vbTab & r("sourcetext")))
+        Dim lines = {"hashid" & vbTab & "stringid" & vbTab & "sourcetext"}.Concat(strings.Rows.Cast(Of DataRow)().Select(Function(r) String.Join(vbTab, "0", r("stringid"), r("sourcetext"))))
         Dim import = Fifa14Installation.DropFile("LanguageStrings.txt", Encoding.Unicode, lines.ToArray())
         Assert.True(i68FifaManager.DetectDataFile(import) AndAlso i68FifaManager.ImportTableFile(import))
         Assert.Empty(Fifa14Installation.Rows("LanguageStrings", "hashid<>0", True))
