@@ -1627,7 +1627,7 @@ Public Class i68FifaScript
         Dim targetdataview As New DataView(target.DataTable)
         targetdataview.Sort = keycolumn
         For Each original As DataRow In originals
-            targetdataview.RowFilter = keycolumn & " = '" & Replace(original(keycolumn), "'", "''") & "'"
+            targetdataview.RowFilter = keycolumn & " = '" & original(keycolumn) & "'"
             targetdataview.RowStateFilter = DataViewRowState.CurrentRows
             If targetdataview.Count < 1 Then
                 'not found, must add it
