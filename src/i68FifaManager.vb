@@ -253,16 +253,16 @@ Public Module i68FifaManager
         ' marker itself is kept. For example, "C:\mods\data\x\y.rx3" becomes "data\x\y.rx3". The
         ' search is case-sensitive, and when no marker is found the full path is used for the
         ' lookup.
-        Dim myIndex As Integer = InStr(myFile.FileInfo.FullName, "data\", CompareMethod.Binary)
+        Dim myIndex As Integer = InStr(myFile.FileInfo.FullName, "data" & Path.DirectorySeparatorChar, CompareMethod.Binary)
 
         If myIndex > 0 Then
             myFilename = Mid(myFile.FileInfo.FullName, myIndex)
         Else
-            myIndex = InStr(myFile.FileInfo.FullName, "dlc\", CompareMethod.Binary)
+            myIndex = InStr(myFile.FileInfo.FullName, "dlc" & Path.DirectorySeparatorChar, CompareMethod.Binary)
             If myIndex > 0 Then
                 myFilename = Mid(myFile.FileInfo.FullName, myIndex)
             Else
-                myIndex = InStr(myFile.FileInfo.FullName, "fifasetup\", CompareMethod.Binary)
+                myIndex = InStr(myFile.FileInfo.FullName, "fifasetup" & Path.DirectorySeparatorChar, CompareMethod.Binary)
                 If myIndex > 0 Then
                     myFilename = Mid(myFile.FileInfo.FullName, myIndex)
                 End If
@@ -1407,7 +1407,6 @@ Public Module i68FifaManager
 
         Try
 
-            Dim myfifafile0 As New i68FifaFile()
             ' The full path is first reduced to an archive name by GetFifaName. Matches are
             ' appended to the list passed in, and that same list is returned, but an exception
             ' gives Nothing instead.
@@ -1416,6 +1415,7 @@ Public Module i68FifaManager
             For Each myBigFile As FifaBigFile In FifaBigFiles
                 myFifaFile = myBigFile.GetArchivedFile(myRelativeFifaName, True)
                 If Not IsNothing(myFifaFile) Then
+                    Dim myfifafile0 As New i68FifaFile()
                     myfifafile0.SourceFullName = filename
                     myfifafile0.BigFile = myBigFile
                     myfifafile0.RelativeFifaName = myRelativeFifaName
