@@ -16,6 +16,8 @@ Public Class i68RichTextBox
     ''' Left empty so no background is filled and the parent shows through.
     ''' </summary>
     Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
+        ' Mono has no transparent native edit control; there its base paints the parent through.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then MyBase.OnPaintBackground(e)
     End Sub
 
     Public Overrides Property BackColor() As Color

@@ -246,4 +246,20 @@ Public Class ControlTests
             Assert.Equal(1, edits)
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub RichTextBoxLetsItsParentShowThrough()
+        Dim rtb As New i68RichTextBox With {.Location = New Point(20, 20), .Size = New Size(200, 100), .BackColor = Color.Transparent,
+            .ForeColor = Color.Red, .Text = "WWWW", .Font = New Font("DejaVu Sans", 18)}
+        Dim f = Host(rtb)
+        f.BackColor = Color.Lime
+        Run(f, Sub()
+            Dim shot = Grab(rtb)
+            Assert.True(Count(shot, Color.Lime) > 10000)
+            Assert.True(Count(shot, Color.Red) > 50)
+            Click(rtb, 150, 80)
+            Press(&H78)
+            Assert.Equal("WWWWx", rtb.Text)
+               End Sub)
+    End Sub
 End Class

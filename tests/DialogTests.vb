@@ -17,13 +17,13 @@ Public Class DialogTests
                                   Assert.Equal(dlg.DarkColor.ToArgb(), shot.GetPixel(dlg.Width - 2, 200).ToArgb())
                                   Assert.True(Count(shot, dlg.DarkColor) > 1000)
                                   Click(ButtonOf(dlg, "Cancel"))
-                              End Sub, modal:=True)
+                              End Sub, AddressOf dlg.ShowDialog)
         Assert.Equal(DialogResult.Cancel, result)
         dlg = New i68DialogBox()
         result = Run(dlg, Sub()
                               Ui(Sub() ButtonOf(dlg, "Ok").Focus())
                               Press(KeyReturn)
-                          End Sub, modal:=True)
+                          End Sub, AddressOf dlg.ShowDialog)
         Assert.Equal(DialogResult.OK, result)
     End Sub
 
@@ -37,8 +37,40 @@ Public Class DialogTests
                                   Press(KeyDown)
                                   Assert.Equal(1, dlg.CurrentIndex)
                                   Click(ButtonOf(dlg, "Ok"))
-                              End Sub, modal:=True)
+                              End Sub, AddressOf dlg.ShowDialog)
         Assert.Equal(DialogResult.OK, result)
         Assert.Equal(1, dlg.CurrentIndex)
+    End Sub
+
+    <Fact>
+    Public Sub MessageBoxAnswersAsAskedInEachStyle()
+        Dim question As New i68MessageBox(i68MessageBox.DialogStyles.QuestionYNC, "Save", "Save the changes?")
+        Dim result = Run(question, Sub()
+                                       Assert.True(Count(Grab(question), Color.FromArgb(250, 250, 250)) > 50)
+                                       Click(ButtonOf(question, "No"))
+                                   End Sub, AddressOf question.ShowMessage)
+        Assert.Equal(DialogResult.No, result)
+
+        Dim query As New i68MessageBox(i68MessageBox.DialogStyles.GenericInput, "Name", "File name?")
+        Dim name As String = Nothing
+        result = Run(query, Sub()
+                                For Each key In {&H61, &H2D, &H37}
+                                    Press(key)
+                                Next
+                                Click(ButtonOf(query, "Ok"))
+                            End Sub, Function() query.ShowFilenameQuery(name))
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal("a7", name)
+
+        Dim log = Path.GetTempFileName()
+        File.WriteAllText(log, "first line" & vbLf & "second line")
+        Dim report As New i68MessageBox(i68MessageBox.DialogStyles.InfoReport, "Log")
+        Dim shown = ""
+        Run(report, Sub()
+                        shown = report.Controls.OfType(Of i68RichTextBox)().Single().Text
+                        Click(ButtonOf(report, "Ok"))
+                    End Sub, Function() report.ShowFile(log))
+        Assert.Equal("first line" & vbLf & "second line", shown)
+        Assert.Equal(DialogResult.OK, report.DialogResult)
     End Sub
 End Class

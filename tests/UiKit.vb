@@ -31,9 +31,10 @@ Friend Module UiKit
         Return f
     End Function
 
-    ''' <summary>Shows the form with Application.Run, or as a dialog, and runs the script beside
-    ''' it; the form is closed when the script ends. A failed assertion or handler fails the test.</summary>
-    Function Run(f As Form, script As Action, Optional modal As Boolean = False) As DialogResult
+    ''' <summary>Shows the form with Application.Run, or through show (a dialog's own call), and runs
+    ''' the script beside it; the form is closed when the script ends. Returns what show returned.
+    ''' A failed assertion or handler fails the test.</summary>
+    Function Run(f As Form, script As Action, Optional show As Func(Of Object) = Nothing) As Object
         Current = f
         Failure = Nothing
         Dim t As New Thread(Sub()
@@ -48,8 +49,8 @@ Friend Module UiKit
                                 Ui(Sub() If f.Visible Then f.Close())
                             End Sub)
         AddHandler f.Shown, Sub() t.Start()
-        Dim result = DialogResult.None
-        If modal Then result = f.ShowDialog() Else Application.Run(f)
+        Dim result As Object = Nothing
+        If show IsNot Nothing Then result = show() Else Application.Run(f)
         t.Join(5000)
         If Failure IsNot Nothing Then ExceptionDispatchInfo.Capture(Failure).Throw()
         Return result
