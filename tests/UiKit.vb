@@ -112,4 +112,19 @@ Friend Module UiKit
         XFlush(Dpy)
         Thread.Sleep(wait)
     End Sub
+
+    ''' <summary>Presses the left button at one point of the control and releases it at another.</summary>
+    Sub Drag(c As Control, fromPoint As Point, toPoint As Point)
+        MoveTo(c, fromPoint.X, fromPoint.Y)
+        XTestFakeButtonEvent(Dpy, 1, True, IntPtr.Zero)
+        XFlush(Dpy)
+        Thread.Sleep(200)
+        Dim p = Ui(Function() c.PointToScreen(fromPoint)) + New Size(toPoint.X - fromPoint.X, toPoint.Y - fromPoint.Y)
+        XTestFakeMotionEvent(Dpy, -1, p.X, p.Y, IntPtr.Zero)
+        XFlush(Dpy)
+        Thread.Sleep(250)
+        XTestFakeButtonEvent(Dpy, 1, False, IntPtr.Zero)
+        XFlush(Dpy)
+        Thread.Sleep(300)
+    End Sub
 End Module
