@@ -575,6 +575,7 @@ Public Class i68Panel
     ''' </summary>
     <Browsable(False)>
     Public Overrides Property BackgroundImage As Image
+        ' Kept in the base control, whose own image is what Mono paints.
         Get
             Return MyBase.BackgroundImage
         End Get

@@ -13,10 +13,10 @@ Public Class i68RichTextBox
     End Sub
 
     ''' <summary>
-    ''' Left empty so no background is filled and the parent shows through.
+    ''' Fills no background, so the parent shows through. Mono has no transparent native edit
+    ''' control, so there the base paints the parent in.
     ''' </summary>
     Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
-        ' Mono has no transparent native edit control; there its base paints the parent through.
         If Type.GetType("Mono.Runtime") IsNot Nothing Then MyBase.OnPaintBackground(e)
     End Sub
 

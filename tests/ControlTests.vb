@@ -197,9 +197,11 @@ Public Class ControlTests
             .BorderSize = 3, .BorderColor = Color.Red, .HoverBackColor = Color.Blue, .BackImage = Solid(Color.Lime), .Opacity = 100,
             .AnimationClick = i68Panel.Animations.Inflateall}
         Dim dark As New i68DarkActivePanel With {.Location = New Point(150, 10), .Size = New Size(200, 120), .BackImage = Solid(Color.Lime)}
-        Dim options = 0
+        Dim plain As New i68DarkPanel With {.Location = New Point(10, 150), .Size = New Size(100, 80)}
+        Dim options = 0, clicks = 0
         AddHandler dark.ActiveOptionChanged, Sub() options += 1
-        Dim f = Host(panel, dark)
+        AddHandler plain.Click, Sub() clicks += 1
+        Dim f = Host(panel, dark, plain)
         Run(f, Sub()
             Dim shot = Grab(panel)
             Assert.Equal(Color.Red.ToArgb(), shot.GetPixel(1, 40).ToArgb())
@@ -223,6 +225,9 @@ Public Class ControlTests
             Next
             Assert.True(widest > before.Width)
             Assert.Equal(before, panel.Bounds)
+            Ui(Sub() plain.Focus())
+            Press(KeyReturn)
+            Assert.Equal(1, clicks)
                End Sub)
     End Sub
 

@@ -67,7 +67,7 @@ Friend Module UiKit
     End Function
 
     Function Grab(c As Control) As Bitmap
-        Thread.Sleep(150)
+        Thread.Sleep(250)
         Dim r = Ui(Function() c.RectangleToScreen(c.ClientRectangle))
         Dim b As New Bitmap(r.Width, r.Height)
         Using g = Graphics.FromImage(b)
