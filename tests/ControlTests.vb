@@ -32,7 +32,7 @@ Public Class ControlTests
             Assert.Equal(0, Count(Grab(btn), Color.Red))
             Ui(Sub() btn.Enabled = True)
             Assert.True(Count(Grab(btn), Color.Red) > 50)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -52,7 +52,7 @@ Public Class ControlTests
             Assert.NotEqual(Count(left, Color.Red), Count(up, Color.Red))
             Click(arrow)
             Assert.Equal(1, clicks)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -76,7 +76,7 @@ Public Class ControlTests
             Click(trio)
             Assert.Equal(i68TrioButton.Options.First, trio.ActiveOption)
             Assert.Equal(3, changes)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -96,7 +96,7 @@ Public Class ControlTests
             MoveTo(f, 350, 250)
             Assert.True(Count(Grab(r1), Color.Lime) > 100)
             Assert.Equal(0, Count(Grab(r2), Color.Lime))
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -114,7 +114,7 @@ Public Class ControlTests
             Click(btn)
             Assert.Equal(1, clicks)
             Assert.True(btn.IsSelected)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -131,7 +131,7 @@ Public Class ControlTests
             Assert.True(Count(Grab(btn), Color.Green) > 1000)
             Click(btn)
             Assert.False(btn.IsSelected)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -160,7 +160,7 @@ Public Class ControlTests
             Thread.Sleep(600)
             Assert.True(seenHidden)
             Assert.True(lbl.Visible)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -180,7 +180,7 @@ Public Class ControlTests
             Press(&H61)
             Press(&H37)
             Assert.Equal("7", digits.Text)
-               End Sub)
+        End Sub)
     End Sub
 
     Private Shared Function Solid(col As Color) As Bitmap
@@ -223,12 +223,13 @@ Public Class ControlTests
                 widest = Math.Max(widest, panel.Width)
                 Thread.Sleep(10)
             Next
+            Thread.Sleep(500)
             Assert.True(widest > before.Width)
             Assert.Equal(before, panel.Bounds)
             Ui(Sub() plain.Focus())
             Press(KeyReturn)
             Assert.Equal(1, clicks)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -249,7 +250,7 @@ Public Class ControlTests
             Assert.Equal(3, changes)
             Click(nav.editButton)
             Assert.Equal(1, edits)
-               End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -265,6 +266,6 @@ Public Class ControlTests
             Click(rtb, 150, 80)
             Press(&H78)
             Assert.Equal("WWWWx", rtb.Text)
-               End Sub)
+        End Sub)
     End Sub
 End Class
