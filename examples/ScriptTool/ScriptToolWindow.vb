@@ -13,7 +13,7 @@ Public Class ScriptToolWindow
     Public Sub New(gameFolder As String, scriptPath As String, exitWhenDone As Boolean)
         MyBase.New()
         Me.ExitWhenDone = exitWhenDone
-        LanguageReader.FileName = Path.Combine(Application.StartupPath, "eng.ini")
+        LanguageReader.FileName = "eng.ini"
         Dim works As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ScriptTool")).FullName
         Logger.FileName = Path.Combine(works, "ScriptTool.log")
         Logger.CreateFile("ScriptTool: " & scriptPath)
