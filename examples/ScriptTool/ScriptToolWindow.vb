@@ -82,7 +82,8 @@ Public Class ScriptToolWindow
     End Sub
 
     Private Sub btnExit_Click(sender As Object, e As EventArgs) Handles btnExit.Click
-        If CanExitApp Then Close()
+        ' The close waits until the button has finished its click flash, which still pumps messages.
+        If CanExitApp Then BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
 
 End Class
