@@ -82,8 +82,14 @@ Public Class ScriptToolWindow
     End Sub
 
     Private Sub btnExit_Click(sender As Object, e As EventArgs) Handles btnExit.Click
-        ' The close waits until the button has finished its click flash, which still pumps messages.
-        If CanExitApp Then BeginInvoke(New MethodInvoker(AddressOf Close))
+        ' The button's click flash pumps messages, and Mono's DoEvents would swallow the quit that
+        ' closing the main window posts, so the window closes once the loop is idle again.
+        If CanExitApp Then AddHandler Application.Idle, AddressOf CloseWhenIdle
+    End Sub
+
+    Private Sub CloseWhenIdle(sender As Object, e As EventArgs)
+        RemoveHandler Application.Idle, AddressOf CloseWhenIdle
+        Close()
     End Sub
 
 End Class
