@@ -405,7 +405,7 @@ Public Module i68FifaManager
                             myFile.IsUnknownFile = False
                             Return True
                         End If
-                    Case "sta"
+                    Case "sta", "st_"
                         If myAsset.IsStadiumFile Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
                             If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
@@ -901,7 +901,7 @@ Public Module i68FifaManager
                             Return True
                         End If
 
-                    Case "polo"
+                    Case "poli"
                         If myAsset.IsPoliceOfficerFile Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
                             If myAsset.IsTextureFile Then
@@ -1217,17 +1217,17 @@ Public Module i68FifaManager
 
         Dim myPatchBigPath As String = ""
         Dim myLocPath As String = ""
-        Dim myLocalizedBigPath As String = ""
+        Dim myExportPath As String = ""
 
         Select Case GameVersion
             Case GameVersions.Fifa15, GameVersions.Fifa16
                 myPatchBigPath = GamePath & "\data_patch.big"
                 myLocPath = GamePath & "\data\loc\locale.big"
-                myLocalizedBigPath = GamePath & "\data\loc"
+                myExportPath = GamePath
             Case Else
                 myPatchBigPath = GamePath & "\Game\patch.big"
                 myLocPath = GamePath & "\Game\data\loc\locale.big"
-                myLocalizedBigPath = GamePath & "\Game\data\loc"
+                myExportPath = GamePath & "\Game"
         End Select
 
         ' The backup is made only once: an existing .bak is never overwritten, so it keeps the
@@ -1289,7 +1289,7 @@ Public Module i68FifaManager
                     ' A file is exported first and its archive entry is deleted only after a
                     ' successful export. The archive is saved after each deletion, so each step is
                     ' written to disk on its own.
-                    If DBfile.Export(GamePath) Then
+                    If DBfile.Export(myExportPath) Then
                         If locale_bigfile.Delete(DBfilename) Then
                             locale_bigfile.Save()
                         End If
@@ -1299,7 +1299,7 @@ Public Module i68FifaManager
                 XMLfile = New FifaFile(locale_bigfile.GetArchivedFile(XMLfilename, True))
 
                 If Not IsNothing(XMLfile) Then
-                    If XMLfile.Export(GamePath) Then
+                    If XMLfile.Export(myExportPath) Then
                         If locale_bigfile.Delete(XMLfilename) Then
                             locale_bigfile.Save()
                         End If
@@ -1311,7 +1311,7 @@ Public Module i68FifaManager
                 If Not IsNothing(patch_bigfile) Then
                     DBfile = New FifaFile(patch_bigfile.GetArchivedFile(DBfilename, True))
                     If Not IsNothing(DBfile) Then
-                        If DBfile.Export(GamePath) Then
+                        If DBfile.Export(myExportPath) Then
                             If patch_bigfile.Delete(DBfilename) Then
                                 patch_bigfile.Save()
                                 needToSaveTable = True
@@ -1321,7 +1321,7 @@ Public Module i68FifaManager
 
                     XMLfile = New FifaFile(patch_bigfile.GetArchivedFile(XMLfilename, True))
                     If Not IsNothing(XMLfile) Then
-                        If XMLfile.Export(GamePath) Then
+                        If XMLfile.Export(myExportPath) Then
                             If patch_bigfile.Delete(XMLfilename) Then
                                 patch_bigfile.Save()
                                 needToSaveTable = True
@@ -1336,7 +1336,7 @@ Public Module i68FifaManager
                     updDBfile = New FifaFile(locale_bigfile.GetArchivedFile(updDBfilename, True))
 
                     If Not IsNothing(updDBfile) Then
-                        If updDBfile.Export(GamePath) Then
+                        If updDBfile.Export(myExportPath) Then
                             If locale_bigfile.Delete(updDBfilename) Then
                                 locale_bigfile.Save()
                             End If
@@ -1346,7 +1346,7 @@ Public Module i68FifaManager
                     updXMLfile = New FifaFile(locale_bigfile.GetArchivedFile(updXMLfilename, True))
 
                     If Not IsNothing(updXMLfile) Then
-                        If updXMLfile.Export(GamePath) Then
+                        If updXMLfile.Export(myExportPath) Then
                             If locale_bigfile.Delete(updXMLfilename) Then
                                 locale_bigfile.Save()
                             End If
@@ -1858,7 +1858,7 @@ Public Module i68FifaManager
             If myBHFile.ReadFile() Then
                 ' Unlike RemoveFileReference, this looks up the entry by its name. The hash is
                 ' then written back before the entry is restored under that name.
-                If myBHFile.GetReferenceIndex(myfile.RelativeFifaName) Then
+                If myBHFile.GetReferenceIndex(ReplaceBackSlashesWithSlashes(myfile.RelativeFifaName)) Then
                     myBHFile.ReferencesList.Item(myBHFile.CurrentReference).Hash = myBHFile.GetHash(myfile.RelativeFifaName)
                     myBHFile.ReferencesList.Item(myBHFile.CurrentReference).Restore(myfile.RelativeFifaName)
                 Else

@@ -26,8 +26,7 @@ Friend Module Fifa14Installation
         i68FifaManager.MainDatabaseXmlFileName = game & "\Game\data\db\fifa_ng_db-meta.xml"
         i68FifaManager.LocalDatabaseFileName = game & "\Game\data\loc\eng_us.db"
         i68FifaManager.LocalDatabaseXmlFileName = game & "\Game\data\loc\eng_us-meta.xml"
-        i68FifaManager.ExtractLocalFile(i68FifaManager.LocalDatabaseFileName, game & "\Game")
-        i68FifaManager.ExtractLocalFile(i68FifaManager.LocalDatabaseXmlFileName, game & "\Game")
+        Assert.True(i68FifaManager.ExtractAllLocalDBFiles())
         Assert.True(i68FifaManager.OpenDatabases())
         i68FifaManager.IsMainDBChanged = False
         i68FifaManager.IsLocalDBChanged = False

@@ -124,7 +124,7 @@ Public Class GameArchiveTests
 
         Assert.True(ExtractAllLocalDBFiles())
         For Each name In {"eng_us.db", "eng_us-meta.xml", "fre_fr.db", "ita_it.db"}
-            Assert.Equal("data/loc/" & name, IO.File.ReadAllText(root & "\data\loc\" & name))
+            Assert.Equal("data/loc/" & name, IO.File.ReadAllText(root & "\Game\data\loc\" & name))
         Next
         Assert.Equal({"data/loc/readme.txt"}, New FifaBigFile(locale).Headers.Select(Function(h) h.Name))
         Assert.Equal({"data/db/fifa_ng_db.db"}, New FifaBigFile(patch).Headers.Select(Function(h) h.Name))
@@ -158,12 +158,14 @@ Public Class GameArchiveTests
         WriteBig(root & "\Game\data.big", "data/sceneassets/kit/kit_1_0_0.rx3", "data/sceneassets/ball/ball_5.rx3")
         Assert.True(InitializeFifaEnvironment())
         Assert.True(RegenerateIndexFile(FifaBigFiles(0), RegenerationModes.IgnoreExternalFiles))
-        Dim ball = GetFifaFiles(root & "\Game\data\sceneassets\ball\ball_5.rx3", New List(Of i68FifaFile))(0)
+        Dim ball = Dropped(root & "\drop\ball_5.rx3")
+        Assert.True(DetectFifaFile(ball))
+        Dim bh = IO.File.ReadAllBytes(root & "\Game\data.bh")
 
         Assert.True(RemoveFileReference(ball))
         Assert.Equal({"data/sceneassets/kit/kit_1_0_0.rx3"}, VisibleNames(ball.BigFile))
         Assert.True(RestoreFileReference(ball))
-        Assert.Equal(2, VisibleNames(ball.BigFile).Length)
+        Assert.Equal(bh, IO.File.ReadAllBytes(root & "\Game\data.bh"))
     End Sub
 
     <Fact>
@@ -208,6 +210,8 @@ Public Class GameArchiveTests
             {"glares_1_2.lnx", "data\sceneassets\fx\"},
             {"j1_2_3.dds", "data\ui\imgassets\kits\"},
             {"font_3.ttf", "data\sceneassets\jerseyfonts\"},
+            {"policeofficer_1_2_3_4.rx3", "data\sceneassets\policeofficer\"},
+            {"st_1_2.big", "ui\artassets\stadiumbig\"},
             {"kit_1_0.rx3", Nothing}}
         For Each pair In expected
             Dim f As New i68FifaFile With {.FileInfo = New FileInfo(Path.Combine(Path.GetTempPath(), pair.Key))}
