@@ -194,8 +194,8 @@ Public Class i68BHManager
                 ListaReferenciasBhhnovo(current) = New FifaLibrary.BhFileReference(Position, entrySize, Unused, Name)
 
                 ' In TakeCareOfExternalFiles mode, an entry that also exists as a loose file
-                ' under GamePath is hidden in the index.
-                Dim provfilename As String = i68FifaManager.GamePath & "\" & i68Utilities.ReplaceSlashesWithBackSlashes(BigFile.Headers(current).Name)
+                ' under GamePath (GamePath\Game before Fifa15) is hidden in the index.
+                Dim provfilename As String = i68FifaManager.GamePath & If(i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa15, "\Game\", "\") & i68Utilities.ReplaceSlashesWithBackSlashes(BigFile.Headers(current).Name)
                 If regmode = i68FifaManager.RegenerationModes.TakeCareOfExternalFiles And File.Exists(provfilename) Then
                     ListaReferenciasBhhnovo(current).Hide()
                 End If

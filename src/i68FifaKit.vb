@@ -32,7 +32,7 @@ Public Class i68FifaKit
     ''' </summary>
     Public Function CheckGraphic() As Boolean
         Try
-            Dim file As String = i68FifaManager.GamePath & "\data\sceneassets\kit\" & FileName
+            Dim file As String = i68FifaManager.GamePath & If(i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa15, "\Game", "") & "\data\sceneassets\kit\" & FileName
             Dim name As String = i68FifaManager.GetFifaName(file)
 
             If Not IsNothing(i68FifaManager.GetFifaFile(name)) Then

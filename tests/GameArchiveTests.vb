@@ -15,7 +15,7 @@ Public Class GameArchiveTests
     End Function
 
     ' Writes an uncompressed EA BIG archive; each entry's content is its own name.
-    Private Shared Sub WriteBig(file As String, ParamArray names As String())
+    Friend Shared Sub WriteBig(file As String, ParamArray names As String())
         Dim be = Function(v As Integer) Net.IPAddress.HostToNetworkOrder(v)
         Dim headerLength = 16 + names.Sum(Function(n) n.Length + 9)
         Directory.CreateDirectory(Path.GetDirectoryName(file))
@@ -144,7 +144,7 @@ Public Class GameArchiveTests
         Dim root = NewGame()
         WriteBig(root & "\Game\data.big", "data/sceneassets/kit/kit_1_0_0.rx3", "data/sceneassets/ball/ball_5.rx3")
         Dim big As New FifaBigFile(root & "\Game\data.big")
-        Dropped(root & "\data\sceneassets\ball\ball_5.rx3")
+        Dropped(root & "\Game\data\sceneassets\ball\ball_5.rx3")
 
         Assert.True(RegenerateIndexFile(big, RegenerationModes.IgnoreExternalFiles))
         Assert.Equal(big.Headers.Select(Function(h) h.Name), VisibleNames(big))
@@ -226,7 +226,7 @@ Public Class GameArchiveTests
         Dim kit As New i68FifaKit With {.TeamID = 1, .TypeID = 0, .Year = 0}
         kit.FileName = kit.GetFileName()
         Assert.False(kit.CheckGraphic())
-        Dropped(root & "\data\sceneassets\kit\" & kit.FileName)
+        Dropped(root & "\Game\data\sceneassets\kit\" & kit.FileName)
         Assert.True(kit.CheckGraphic())
     End Sub
 

@@ -72,24 +72,31 @@ Public Class ScriptTests
         Assert.Equal({31, 13}, {Row("leagueteamlinks", "teamid=101")("leagueid"), Row("leagueteamlinks", "teamid=101")("prevleagueid")})
         Assert.Equal({13, 31}, {Row("leagueteamlinks", "teamid=102")("leagueid"), Row("leagueteamlinks", "teamid=102")("prevleagueid")})
 
-        ' The adboard type is a FIFA 15/16 field; the repairs come last. RepairTeamKits keeps the
-        ' kits whose graphic is found (here as loose files), unlocks them and renumbers them.
-        i68FifaManager.GameVersion = i68FifaManager.GameVersions.Fifa15
+        ' RepairTeamKits keeps the kits whose graphic is found (one archived, the others loose
+        ' under Game\data\sceneassets\kit), unlocks them and renumbers them.
         Dim kits As DataView = i68FifaManager.MainDatabase.GetTable("teamkits").ConvertToDataTable().DefaultView
-        Directory.CreateDirectory(game & "/data/sceneassets/kit")
-        For Each k As DataRowView In kits
-            If k("teamtechid") <> 102 OrElse k("teamkittypetechid") <> 0 Then File.WriteAllText(game & "/data/sceneassets/kit/" & New i68FifaKit(k).FileName, "")
+        Dim archived As String = New i68FifaKit(kits(0)).FileName
+        GameArchiveTests.WriteBig(game & "/Game/kits.big", "data/sceneassets/kit/" & archived)
+        i68FifaManager.FifaBigFiles.Clear()
+        i68FifaManager.FifaBigFiles.Add(New FifaBigFile(game & "/Game/kits.big"))
+        Directory.CreateDirectory(game & "/Game/data/sceneassets/kit")
+        For Each k As DataRowView In kits.Cast(Of DataRowView).Skip(1)
+            If k("teamtechid") <> 102 OrElse k("teamkittypetechid") <> 0 Then File.WriteAllText(game & "/Game/data/sceneassets/kit/" & New i68FifaKit(k).FileName, "")
         Next
-        Dim repairs = Fifa14Installation.DropFile("repairs.txt", Encoding.UTF8,
-            "SetStadiumAdboardType(Stadio della Riva, 2)", "RepairStadiumAssignments()", "RepairTeamKits(true)")
+        Dim repairs = Fifa14Installation.DropFile("repairs.txt", Encoding.UTF8, "RepairStadiumAssignments()", "RepairTeamKits(true)")
         Assert.True(i68FifaManager.ExecuteScriptFile(repairs))
-        Assert.Equal(2, Row("stadiums", "stadiumid=301")("adboardtype"))
         Assert.InRange(CStr(Row("stadiumassignments", "teamid=103")("stadiumcustomname")).Length, 1, 26)
         Dim repaired As DataRow() = Fifa14Installation.Rows("teamkits", "")
         Assert.Equal(kits.Count - 1, repaired.Length)
         Assert.Empty(Fifa14Installation.Rows("teamkits", "teamtechid=102 and teamkittypetechid=0"))
         Assert.Empty(Fifa14Installation.Rows("teamkits", "islocked<>0"))
         Assert.Equal(Enumerable.Range(0, repaired.Length), repaired.Select(Function(r) CInt(r("teamkitid"))))
+
+        ' The adboard type is a FIFA 15/16 field.
+        i68FifaManager.GameVersion = i68FifaManager.GameVersions.Fifa15
+        Dim adboard = Fifa14Installation.DropFile("adboard.txt", Encoding.UTF8, "SetStadiumAdboardType(Stadio della Riva, 2)")
+        Assert.True(i68FifaManager.ExecuteScriptFile(adboard))
+        Assert.Equal(2, Row("stadiums", "stadiumid=301")("adboardtype"))
 
         Dim log As String = File.ReadAllText(game & "/../log.txt")
         Assert.Equal(23, CountOf(log, "command executed succesfully."))
