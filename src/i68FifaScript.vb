@@ -1616,7 +1616,6 @@ Public Class i68FifaScript
     ''' the key value goes quoted into the filter, so a string key such as stringid matches too.
     ''' </summary>
     Public Function MergeLocalTable(ByVal servicetable As i68FifaTable, ByVal canadd As Boolean, ByVal canoverwrite As Boolean) As String
-        Dim addedrecords As Integer = 0
         Dim keycolumn As String = servicetable.FindKeyColumn()
         If IsNothing(keycolumn) Then Return False
         Dim idcolumn As String = servicetable.FindIDColumn()
@@ -1632,24 +1631,11 @@ Public Class i68FifaScript
             If targetdataview.Count < 1 Then
                 'not found, must add it
                 If canadd Then
-                    Dim servicedataview As New DataView(target.DataTable)
-                    servicedataview.Sort = keycolumn
-                    Dim rownumber As Integer = 0
-                    ' A new key is the first integer above the running counter that the target
-                    ' does not use. Example: with keys 1, 2 and 4 present, the first added row
-                    ' gets 3, and the next search starts at 4 and gives 5.
-                    While rownumber >= 0
-                        addedrecords += 1
-                        rownumber = servicedataview.Find(addedrecords)
-                    End While
+                    ' The key is absent from the target, so the new row keeps it.
                     Dim newrecord As DataRow = target.DataTable.NewRow
                     For Each column As DataColumn In target.DataTable.Columns
                         Try
-                            If column.ColumnName = keycolumn Then
-                                newrecord(column.ColumnName) = addedrecords
-                            Else
-                                newrecord(column.ColumnName) = original(column.ColumnName)
-                            End If
+                            newrecord(column.ColumnName) = original(column.ColumnName)
                         Catch ex As Exception
                             ' A column missing from the import is filled from the target's first
                             ' row, so the target must not be empty.

@@ -115,12 +115,17 @@ Public Class DatabaseTests
         Assert.Equal(4, Fifa14Installation.Rows("manager", "").Length)
 
         Dim strings = Fifa14Installation.DropFile("LanguageStrings.txt", Encoding.Unicode, "hashid" & vbTab & "stringid" & vbTab & "sourcetext",
-            "0" & vbTab & "TeamName_104" & vbTab & "Borgo Nuova")
-        Dim local As New i68FifaTable With {.TableFile = strings.FileInfo}
-        Assert.True(local.Load(strings.SourceFullName))
-        Assert.True(local.Merge(i68FifaManager.MergingModes.Overwrite))
+            "0" & vbTab & "TeamName_104" & vbTab & "Borgo Nuova", "0" & vbTab & "TeamName_105" & vbTab & "Riva Nuova")
+        Dim count As Integer = Fifa14Installation.Rows("LanguageStrings", "", True).Length
+        For merges = 1 To 2
+            Dim local As New i68FifaTable With {.TableFile = strings.FileInfo}
+            Assert.True(local.Load(strings.SourceFullName))
+            Assert.True(local.Merge(i68FifaManager.MergingModes.AddOverwrite))
+        Next
         Assert.True(i68FifaManager.IsLocalDBChanged)
         Assert.Equal("Borgo Nuova", Fifa14Installation.Rows("LanguageStrings", "stringid='TeamName_104'", True)(0)("sourcetext"))
+        Assert.Equal("Riva Nuova", Fifa14Installation.Rows("LanguageStrings", "stringid='TeamName_105'", True).Single()("sourcetext"))
+        Assert.Equal(count + 1, Fifa14Installation.Rows("LanguageStrings", "", True).Length)
     End Sub
 
     <Fact>
