@@ -47,6 +47,7 @@ Public Class i68RARManager
                 If IsNothing(TargetPath) Then
                     TargetPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\temp"
                 End If
+                Directory.CreateDirectory(TargetPath)
 
                 While reader.MoveToNextEntry()
 
@@ -83,6 +84,7 @@ Public Class i68RARManager
                 If IsNothing(TargetPath) Then
                     TargetPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\temp"
                 End If
+                Directory.CreateDirectory(TargetPath)
 
                 While reader.MoveToNextEntry()
 

@@ -21,12 +21,14 @@ Public Class ArchiveTests
         Dim rar As New i68RARManager(MakeZip(folder))
         rar.GetFileList()
         Assert.Equal({"kits/kit_1.txt", "readme.txt"}, rar.FileList.ToArray())
-        rar.TargetPath = Directory.CreateDirectory(Path.Combine(folder, "out")).FullName
+        rar.TargetPath = Path.Combine(folder, "out")
         Assert.True(rar.ExtractFiles("KIT_"))
         Assert.True(File.Exists(Path.Combine(folder, "out", "kits", "kit_1.txt")))
         Assert.False(File.Exists(Path.Combine(folder, "out", "readme.txt")))
+        rar.TargetPath = Path.Combine(folder, "all")
         rar.ExtractFiles()
-        Assert.Equal("two", File.ReadAllText(Path.Combine(folder, "out", "readme.txt")))
+        Assert.Equal("one", File.ReadAllText(Path.Combine(folder, "all", "kits", "kit_1.txt")))
+        Assert.Equal("two", File.ReadAllText(Path.Combine(folder, "all", "readme.txt")))
     End Sub
 
     ' A tar whose second entry climbs out of the target folder: that entry is skipped.
@@ -43,13 +45,13 @@ Public Class ArchiveTests
         Dim rar As New i68RARManager(tarPath)
         rar.GetFileList()
         Assert.Equal({"kits/kit_2.txt", "../escaped_kit.txt"}, rar.FileList.ToArray())
-        rar.TargetPath = Directory.CreateDirectory(Path.Combine(folder, "out")).FullName
+        rar.TargetPath = Path.Combine(folder, "out")
         Assert.True(rar.ExtractFiles("kit"))
         Assert.Equal("kit", File.ReadAllText(Path.Combine(folder, "out", "kits", "kit_2.txt")))
         Assert.False(File.Exists(Path.Combine(folder, "escaped_kit.txt")))
-        File.Delete(Path.Combine(folder, "out", "kits", "kit_2.txt"))
+        rar.TargetPath = Path.Combine(folder, "all")
         rar.ExtractFiles()
-        Assert.True(File.Exists(Path.Combine(folder, "out", "kits", "kit_2.txt")))
+        Assert.Equal("kit", File.ReadAllText(Path.Combine(folder, "all", "kits", "kit_2.txt")))
         Assert.False(File.Exists(Path.Combine(folder, "escaped_kit.txt")))
     End Sub
 
