@@ -148,7 +148,7 @@ Public Module i68Utilities
             Return thecolor
         ElseIf InStr(color, "navy") > 0 Or InStr(color, "blumarino") > 0 Or InStr(color, "azulmarino") > 0 Or InStr(color, "bleumarine") > 0 Then
             color = 13
-            thecolor = Drawing.Color.FromArgb(255, 128, 0, 0)
+            thecolor = Drawing.Color.FromArgb(255, 0, 0, 128)
             Return thecolor
         ElseIf InStr(color, "midnightblue") > 0 Or InStr(color, "azulmedianoche") > 0 Or InStr(color, "blunotte") > 0 Or InStr(color, "bleunuit") > 0 Then
             color = 13
@@ -1147,9 +1147,7 @@ Public Module i68Utilities
     Public Function GetKnownFolderPath(ByVal foldername As String) As String
         Dim s As New StringBuilder(300)
         Try
-            ' The same GUID that SearchKnownFolders returns for "downloads".
-            Dim guiddownload = New Guid("374DE290-123F-4565-9164-39C4925E467B")
-            SHGetKnownFolderPath(guiddownload, 0, Nothing, s)
+            SHGetKnownFolderPath(SearchKnownFolders(foldername), 0, Nothing, s)
 
         Catch ex As Exception
         End Try
@@ -1161,7 +1159,7 @@ Public Module i68Utilities
         Dim arch As String = Environment.GetEnvironmentVariable("PROCESSOR_ARCHITECTURE")
         ' PROCESSOR_ARCHITECTURE describes the process, so a 32-bit process on 64-bit Windows sees
         ' "x86" and gets "32b". A missing or empty value also gives "32b"; "AMD64" gives "64b".
-        Return IIf(String.IsNullOrEmpty(arch) Or
+        Return IIf(String.IsNullOrEmpty(arch) OrElse
            String.Compare(arch, 0, "x86", 0, 3, True) = 0, 32, 64).ToString + "b"
     End Function
 

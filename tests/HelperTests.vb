@@ -63,6 +63,7 @@ Public Class HelperTests
         Assert.Equal(Color.FromArgb(255, 0, 127, 235).ToArgb(), SetColorByName(name).ToArgb())
         Assert.Equal("3", name)
         Assert.True(SetColorByName("no colour").IsEmpty)
+        Assert.Equal(Color.FromArgb(255, 0, 0, 128).ToArgb(), SetColorByName("navy").ToArgb())
         Dim orange = Color.FromArgb(255, 255, 128, 0).ToArgb()
         Assert.Equal(orange, SetColorbyValues("#FF8000").ToArgb())
         Assert.Equal(orange, SetColorbyValues("255, 128, 000").ToArgb())
@@ -243,6 +244,8 @@ Public Class HelperTests
             Assert.Equal("64b", GetOSArchitectureLegacy())
             Environment.SetEnvironmentVariable("PROCESSOR_ARCHITECTURE", "x86")
             Assert.Equal("32b", GetOSArchitectureLegacy())
+            Environment.SetEnvironmentVariable("PROCESSOR_ARCHITECTURE", Nothing)
+            Assert.Equal("32b", GetOSArchitectureLegacy())
         Finally
             Environment.SetEnvironmentVariable("PROCESSOR_ARCHITECTURE", arch)
         End Try
@@ -250,11 +253,12 @@ Public Class HelperTests
 
         ' The known folders come from this machine's XDG user folders.
         Dim config = NewFolder()
-        File.WriteAllText(Path.Combine(config, "user-dirs.dirs"), "XDG_DOWNLOAD_DIR=""$HOME/Scaricati""" & vbLf)
+        File.WriteAllText(Path.Combine(config, "user-dirs.dirs"), "XDG_DOWNLOAD_DIR=""$HOME/Scaricati""" & vbLf & "XDG_DOCUMENTS_DIR=""$HOME/Documenti""" & vbLf)
         Dim oldConfig = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Try
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", config)
             Assert.Equal(Environment.GetEnvironmentVariable("HOME") & "/Scaricati", GetKnownFolderPath("downloads"))
+            Assert.Equal(Environment.GetEnvironmentVariable("HOME") & "/Documenti", GetKnownFolderPath("documents"))
         Finally
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", oldConfig)
         End Try
