@@ -87,12 +87,12 @@ Public Class HelperTests
             Assert.True(p.WaitForExit(10000))
         End Using
         Assert.Equal("hidden", inFolder("hidden.txt"))
-        Assert.True(ExecuteDosCommand("echo dos > dos.txt", folder))
-        Assert.Equal("dos", inFolder("dos.txt"))
-        Using p As Process = StartDosProcess("echo one > dos1.txt", folder)
+        Assert.True(ExecuteDosCommand("echo spaced > ""two words.txt""", folder))
+        Assert.Equal("spaced", inFolder("two words.txt"))
+        Using p As Process = StartDosProcess("echo one > ""dos 1.txt""", folder)
             Assert.True(p.WaitForExit(10000))
         End Using
-        Assert.Equal("one", inFolder("dos1.txt"))
+        Assert.Equal("one", inFolder("dos 1.txt"))
         Assert.True(StartDosProcess("echo two > dos2.txt", folder, True))
         Assert.Equal("two", inFolder("dos2.txt"))
         Using host As New Form With {.Width = 500, .Height = 400}
