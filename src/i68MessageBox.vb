@@ -86,6 +86,9 @@ Public Class i68MessageBox
             Case Else
                 Height = 395
         End Select
+        ' The input styles set their boxes between the message and the buttons, so they are 50
+        ' pixels taller and keep the message as high as in the other styles.
+        If DialogStyle = DialogStyles.GenericInput Or DialogStyle = DialogStyles.RangeInput Then Height += 50
         Width = 520
         ' With a 1040-pixel working area and a height of 215, this gives 330, which is higher than
         ' the 412 that exact centring would give.

@@ -51,9 +51,13 @@ Public Class DialogTests
                                    End Sub, AddressOf question.ShowMessage)
         Assert.Equal(DialogResult.No, result)
 
-        Dim query As New i68MessageBox(i68MessageBox.DialogStyles.GenericInput, "Name", "File name?")
+        Dim query As New i68MessageBox(i68MessageBox.DialogStyles.GenericInput, "Name", "File name?" & vbLf & "Letters and digits")
         Dim name As String = Nothing
         result = Run(query, Sub()
+                                Dim prompt = query.Controls.OfType(Of i68Label)().Single(Function(l) l.Text.StartsWith("File"))
+                                Dim box = query.Controls.OfType(Of i68MaskedTextBox)().Single()
+                                Assert.True(prompt.Height >= prompt.GetPreferredSize(New Size(prompt.Width, 0)).Height)
+                                Assert.True(prompt.Bottom < box.Top AndAlso box.Bottom < ButtonOf(query, "Ok").Top)
                                 For Each key In {&H61, &H2D, &H37}
                                     Press(key)
                                 Next
