@@ -197,7 +197,7 @@ Public Class i68Navigator
         Me.allButton.IsThirdOptionEnabled = False
         Me.allButton.TextFirstOption = "Recent"
         Me.allButton.TextSecondOption = "All"
-        Me.allButton.TextSecondOption = "Random"
+        Me.allButton.TextThirdOption = "Random"
 
         'Carico i bottani sul Control e li dimensiono opportunamente
         Me.Controls.Add(Me.leftarrowButton)
@@ -485,8 +485,7 @@ Public Class i68Navigator
                 Me.allButton.TabStop = True
                 Me.ButtonsCount = 5
                 ' The window starts on the last five objects: with ObjectsCount 12, the offset is
-                ' 7 and the dots show objects 8 to 12 in Crescent order. OnMouseEnter calls this
-                ' method, so hovering also moves the window back there.
+                ' 7 and the dots show objects 8 to 12 in Crescent order.
                 Me.LowerObjectOffset = Me.ObjectsCount - 5
         End Select
 
@@ -603,7 +602,6 @@ Public Class i68Navigator
             End If
             Me.LightColor = ControlPaint.Light(Me.HoverBackColor, 0.8F)
             Me.DarkColor = ControlPaint.Dark(Me.HoverBackColor, 0.2F)
-            Me.UpdateHostedControlsLayout(Me)
             Me.Invalidate()
         End If
         ' IsMouseOn is tracked even when IsMouseActive is off.

@@ -235,10 +235,11 @@ Public Class ControlTests
     <Fact>
     Public Sub NavigatorsPageThroughObjects()
         Dim nav As New i68NavigatorPlus With {.Location = New Point(10, 10), .ObjectsCount = 3, .CurrentObject = 1}
+        Dim all As New i68Navigator With {.Location = New Point(10, 60), .ObjectsCount = 8, .CurrentObject = 4}
         Dim changes = 0, edits = 0
         AddHandler nav.CurrentObjectChanged, Sub() changes += 1
         AddHandler nav.EditButtonClick, Sub() edits += 1
-        Dim f = Host(nav)
+        Dim f = Host(nav, all)
         Run(f, Sub()
             Click(nav.rightarrowButton)
             Assert.Equal(2, nav.CurrentObject)
@@ -250,6 +251,13 @@ Public Class ControlTests
             Assert.Equal(3, changes)
             Click(nav.editButton)
             Assert.Equal(1, edits)
+            Click(all.allButton)
+            Assert.True(all.IsShowAllEnabled)
+            Assert.Equal("All", all.allButton.Text)
+            Click(all.leftarrowButton)
+            MoveTo(f, 350, 250)
+            Click(all.objectButton1)
+            Assert.Equal(3, all.CurrentObject)
         End Sub)
     End Sub
 
