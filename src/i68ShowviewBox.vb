@@ -185,9 +185,9 @@ Public Class i68ShowviewBox
 
                 If ElementList.Count > 1 Then
                     barScroll.Minimum = 0
-                    ' ShowElement ignores indexes outside 0 to Count - 1, so a scroll value equal
-                    ' to Count leaves the current element on screen.
-                    barScroll.Maximum = ElementList.Count
+                    ' The bar reaches no further than Maximum - LargeChange + 1, so Maximum adds the
+                    ' LargeChange set below to make that the last element, Count - 1.
+                    barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = 1
                     ' Count / 5 is a Double that is rounded to Integer, so 12 elements give 2.4,
@@ -206,7 +206,7 @@ Public Class i68ShowviewBox
                 Me.Controls.Add(barScroll)
                 If ElementList.Count > 1 Then
                     barScroll.Minimum = 1
-                    barScroll.Maximum = ElementList.Count
+                    barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = Math.Max(1, ElementList.Count / 5)
                 Else
@@ -220,7 +220,7 @@ Public Class i68ShowviewBox
                 Me.Controls.Add(barScroll)
                 If ElementList.Count > 1 Then
                     barScroll.Minimum = 1
-                    barScroll.Maximum = ElementList.Count
+                    barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = Math.Max(1, ElementList.Count / 5)
                 Else
@@ -234,7 +234,7 @@ Public Class i68ShowviewBox
                 Me.Controls.Add(barScroll)
                 If ElementList.Count > 1 Then
                     barScroll.Minimum = 1
-                    barScroll.Maximum = ElementList.Count
+                    barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = Math.Max(1, ElementList.Count / 5)
                 Else

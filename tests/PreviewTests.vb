@@ -43,7 +43,11 @@ Public Class PreviewTests
             Next
         End Using
         File.WriteAllText(Place("page.html"), "<html><body>news</body></html>")
-        Dim files = {"notes.txt", "work.log", "flag.png", "ball.dds", "kit.rx3", "page.html"}.
+        Dim more = Enumerable.Range(7, 7).Select(Function(i) i & ".txt").ToArray()
+        For Each n In more
+            File.WriteAllText(Place(n), n)
+        Next
+        Dim files = {"notes.txt", "work.log", "flag.png", "ball.dds", "kit.rx3", "page.html"}.Concat(more).
             Select(Function(n) New i68FifaFile With {.FileInfo = New FileInfo(Place(n))}).ToList()
         Dim box As New i68FifaShowviewBox("Preview", files)
         Dim result = Run(box, Sub()
@@ -64,6 +68,10 @@ Public Class PreviewTests
             Dim browser = box.Controls.OfType(Of WebBrowser)().Single()
             Assert.True(browser.Visible)
             Assert.False(picture.Visible)
+            For i = 7 To 13
+                NextElement()
+            Next
+            Assert.Equal("13.txt", text.Text.Trim())
             Click(box.Controls.OfType(Of i68Button)().Single())
                                   End Sub, AddressOf box.ShowDialog)
         Assert.Equal(DialogResult.OK, result)
