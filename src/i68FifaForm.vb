@@ -482,7 +482,7 @@ Public Class i68FifaForm
     <System.ComponentModel.Category("WindowStyle")>
     <System.ComponentModel.DefaultValue(True)>
     <System.ComponentModel.Description("The moving style of the form.")>
-    Public Property IsFormDraggingEnabled As Boolean
+    Public Property IsFormDraggingEnabled As Boolean = True
 #End Region
 #Region " Sistema "
     <System.ComponentModel.Category("Behavior")>

@@ -57,7 +57,7 @@ Public Class i68Panel
     Private _Image As Image
     Private _IsFocusActive As Boolean
     Private _IsMouseActive As Boolean
-    Private _Opacity As Single
+    Private _Opacity As Single = 100
     'Protected fields
     Protected Friend SolidColor, LightColor, DarkColor As Color
     Protected Friend animationCounter As Integer
@@ -558,7 +558,7 @@ Public Class i68Panel
         End Get
         Set(ByVal value As Single)
             ' Values above 100 are clamped to 100. The faded image is rebuilt only when the value
-            ' actually changes, and _Opacity starts at 0, the Single default.
+            ' actually changes, and _Opacity starts at its default of 100.
             If value > 100 Then value = 100
             If value <> _Opacity Then
                 _Opacity = value

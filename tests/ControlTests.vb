@@ -194,7 +194,7 @@ Public Class ControlTests
     <Fact>
     Public Sub PanelsShowBorderImageHoverAndAnimation()
         Dim panel As New i68Panel With {.Location = New Point(10, 10), .Size = New Size(100, 80), .BorderStyle = i68Panel.BorderStyles.Solid,
-            .BorderSize = 3, .BorderColor = Color.Red, .HoverBackColor = Color.Blue, .BackImage = Solid(Color.Lime), .Opacity = 100,
+            .BorderSize = 3, .BorderColor = Color.Red, .HoverBackColor = Color.Blue, .BackImage = Solid(Color.Lime),
             .AnimationClick = i68Panel.Animations.Inflateall}
         Dim dark As New i68DarkActivePanel With {.Location = New Point(150, 10), .Size = New Size(200, 120), .BackImage = Solid(Color.Lime)}
         Dim plain As New i68DarkPanel With {.Location = New Point(10, 150), .Size = New Size(100, 80)}

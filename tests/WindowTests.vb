@@ -11,7 +11,6 @@ Public Class WindowTests
 
         Sub New(languageFile As String)
             LanguageReader.FileName = languageFile
-            IsFormDraggingEnabled = True
             AddHandler lblStatus.TextChanged, Sub() Texts.Add(lblStatus.Text)
         End Sub
 
