@@ -499,6 +499,14 @@ Public Class i68TextBox
     Protected Sub StoreForecolor()
         StoredForecolor = ForeColor
     End Sub
+    ''' <summary>
+    ''' Mono's X11 driver never sends WM_ENABLE, so there a change of Enabled is passed to WndProc
+    ''' as one, before the base raises EnabledChanged.
+    ''' </summary>
+    Protected Overrides Sub OnEnabledChanged(e As EventArgs)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then WndProc(Message.Create(IntPtr.Zero, &HA, IntPtr.Zero, IntPtr.Zero))
+        MyBase.OnEnabledChanged(e)
+    End Sub
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Select Case m.Msg
             ' Exit Sub returns before MyBase.WndProc, so the base TextBox never handles this

@@ -103,6 +103,14 @@ Public Class i68MaskedTextBox
     Protected Sub StoreForecolor()
         StoredForecolor = Me.ForeColor
     End Sub
+    ''' <summary>
+    ''' Mono's X11 driver never sends WM_ENABLE, so there a change of Enabled is passed to WndProc
+    ''' as one, before the base raises EnabledChanged.
+    ''' </summary>
+    Protected Overrides Sub OnEnabledChanged(e As EventArgs)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Me.WndProc(Message.Create(IntPtr.Zero, &HA, IntPtr.Zero, IntPtr.Zero))
+        MyBase.OnEnabledChanged(e)
+    End Sub
 
     ''' <summary>
     ''' &amp;HA is WM_ENABLE and &amp;HF is WM_PAINT; every other message goes straight to the base

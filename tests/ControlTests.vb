@@ -166,8 +166,9 @@ Public Class ControlTests
     <Fact>
     Public Sub TextBoxesFrameAndFilterKeys()
         Dim box As New i68TextBox With {.Location = New Point(20, 20), .Size = New Size(150, 24), .BorderColor = Color.Red,
-            .BorderMode = i68TextBox.BorderStyles.FixedBold}
-        Dim digits As New i68MaskedTextBox With {.Location = New Point(20, 80), .Size = New Size(150, 24), .MaskStyle = i68MaskedTextBox.MaskStyles.NumericsOnly}
+            .BorderMode = i68TextBox.BorderStyles.FixedBold, .DisabledColorMode = i68TextBox.DisabledModeColor.CurrentDisabledColor}
+        Dim digits As New i68MaskedTextBox With {.Location = New Point(20, 80), .Size = New Size(150, 24), .MaskStyle = i68MaskedTextBox.MaskStyles.NumericsOnly,
+            .DisabledColorMode = i68MaskedTextBox.DisabledModeColor.CurrentDisabledColor}
         Dim f = Host(box, digits)
         Run(f, Sub()
             Dim shot = Grab(f)
@@ -180,6 +181,10 @@ Public Class ControlTests
             Press(&H61)
             Press(&H37)
             Assert.Equal("7", digits.Text)
+            Ui(Sub() box.Enabled = False)
+            Ui(Sub() digits.Enabled = False)
+            Assert.True(Count(Grab(box), Color.SkyBlue) > 5)
+            Assert.True(Count(Grab(digits), Color.SkyBlue) > 5)
         End Sub)
     End Sub
 
