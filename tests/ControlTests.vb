@@ -166,8 +166,9 @@ Public Class ControlTests
     <Fact>
     Public Sub TextBoxesFrameAndFilterKeys()
         Dim box As New i68TextBox With {.Location = New Point(20, 20), .Size = New Size(150, 24), .BorderColor = Color.Red,
-            .BorderMode = i68TextBox.BorderStyles.FixedBold}
-        Dim digits As New i68MaskedTextBox With {.Location = New Point(20, 80), .Size = New Size(150, 24), .MaskStyle = i68MaskedTextBox.MaskStyles.NumericsOnly}
+            .BorderMode = i68TextBox.BorderStyles.FixedBold, .DisabledColorMode = i68TextBox.DisabledModeColor.CurrentDisabledColor}
+        Dim digits As New i68MaskedTextBox With {.Location = New Point(20, 80), .Size = New Size(150, 24), .MaskStyle = i68MaskedTextBox.MaskStyles.NumericsOnly,
+            .DisabledColorMode = i68MaskedTextBox.DisabledModeColor.CurrentDisabledColor}
         Dim f = Host(box, digits)
         Run(f, Sub()
             Dim shot = Grab(f)
@@ -180,6 +181,10 @@ Public Class ControlTests
             Press(&H61)
             Press(&H37)
             Assert.Equal("7", digits.Text)
+            Ui(Sub() box.Enabled = False)
+            Ui(Sub() digits.Enabled = False)
+            Assert.True(Count(Grab(box), Color.SkyBlue) > 5)
+            Assert.True(Count(Grab(digits), Color.SkyBlue) > 5)
         End Sub)
     End Sub
 
@@ -194,7 +199,7 @@ Public Class ControlTests
     <Fact>
     Public Sub PanelsShowBorderImageHoverAndAnimation()
         Dim panel As New i68Panel With {.Location = New Point(10, 10), .Size = New Size(100, 80), .BorderStyle = i68Panel.BorderStyles.Solid,
-            .BorderSize = 3, .BorderColor = Color.Red, .HoverBackColor = Color.Blue, .BackImage = Solid(Color.Lime), .Opacity = 100,
+            .BorderSize = 3, .BorderColor = Color.Red, .HoverBackColor = Color.Blue, .BackImage = Solid(Color.Lime),
             .AnimationClick = i68Panel.Animations.Inflateall}
         Dim dark As New i68DarkActivePanel With {.Location = New Point(150, 10), .Size = New Size(200, 120), .BackImage = Solid(Color.Lime)}
         Dim plain As New i68DarkPanel With {.Location = New Point(10, 150), .Size = New Size(100, 80)}
@@ -235,10 +240,11 @@ Public Class ControlTests
     <Fact>
     Public Sub NavigatorsPageThroughObjects()
         Dim nav As New i68NavigatorPlus With {.Location = New Point(10, 10), .ObjectsCount = 3, .CurrentObject = 1}
+        Dim all As New i68Navigator With {.Location = New Point(10, 60), .ObjectsCount = 8, .CurrentObject = 4}
         Dim changes = 0, edits = 0
         AddHandler nav.CurrentObjectChanged, Sub() changes += 1
         AddHandler nav.EditButtonClick, Sub() edits += 1
-        Dim f = Host(nav)
+        Dim f = Host(nav, all)
         Run(f, Sub()
             Click(nav.rightarrowButton)
             Assert.Equal(2, nav.CurrentObject)
@@ -250,6 +256,13 @@ Public Class ControlTests
             Assert.Equal(3, changes)
             Click(nav.editButton)
             Assert.Equal(1, edits)
+            Click(all.allButton)
+            Assert.True(all.IsShowAllEnabled)
+            Assert.Equal("All", all.allButton.Text)
+            Click(all.leftarrowButton)
+            MoveTo(f, 350, 250)
+            Click(all.objectButton1)
+            Assert.Equal(3, all.CurrentObject)
         End Sub)
     End Sub
 
