@@ -522,7 +522,9 @@ Public Class i68TextBox
                         Case DisabledModeColor.CurrentForecolor
                             Exit Sub
                         Case DisabledModeColor.CurrentDisabledColor
-                            ForeColor = DisabledColor
+                            ' The base property shows the colour without storing it, so the
+                            ' enabled colour survives for re-enabling.
+                            MyBase.ForeColor = DisabledColor
                             Exit Sub
                     End Select
                 End If

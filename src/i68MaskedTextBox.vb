@@ -133,7 +133,8 @@ Public Class i68MaskedTextBox
                             ' do not change color.. leave as is
                             Exit Sub
                         Case DisabledModeColor.CurrentDisabledColor
-                            Me.ForeColor = DisabledColor
+                            ' MyBase leaves StoredForecolor alone, so enabling gives its colour back
+                            MyBase.ForeColor = DisabledColor
                             Exit Sub
                     End Select
                 End If

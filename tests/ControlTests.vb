@@ -166,9 +166,9 @@ Public Class ControlTests
     <Fact>
     Public Sub TextBoxesFrameAndFilterKeys()
         Dim box As New i68TextBox With {.Location = New Point(20, 20), .Size = New Size(150, 24), .BorderColor = Color.Red,
-            .BorderMode = i68TextBox.BorderStyles.FixedBold, .DisabledColorMode = i68TextBox.DisabledModeColor.CurrentDisabledColor}
+            .BorderMode = i68TextBox.BorderStyles.FixedBold, .DisabledColorMode = i68TextBox.DisabledModeColor.CurrentDisabledColor, .ForeColor = Color.LightGreen}
         Dim digits As New i68MaskedTextBox With {.Location = New Point(20, 80), .Size = New Size(150, 24), .MaskStyle = i68MaskedTextBox.MaskStyles.NumericsOnly,
-            .DisabledColorMode = i68MaskedTextBox.DisabledModeColor.CurrentDisabledColor}
+            .DisabledColorMode = i68MaskedTextBox.DisabledModeColor.CurrentDisabledColor, .ForeColor = Color.LightGreen}
         Dim f = Host(box, digits)
         Run(f, Sub()
             Dim shot = Grab(f)
@@ -181,10 +181,17 @@ Public Class ControlTests
             Press(&H61)
             Press(&H37)
             Assert.Equal("7", digits.Text)
-            Ui(Sub() box.Enabled = False)
-            Ui(Sub() digits.Enabled = False)
-            Assert.True(Count(Grab(box), Color.SkyBlue) > 5)
-            Assert.True(Count(Grab(digits), Color.SkyBlue) > 5)
+            ' Disabled, each shows DisabledColor; enabled again, its own ForeColor, even one set while disabled.
+            For Each c As Control In {box, digits}
+                Ui(Sub() c.Enabled = False)
+                Assert.True(Painted(c, Color.SkyBlue) > 5)
+                Ui(Sub() c.Enabled = True)
+                Assert.True(Painted(c, Color.LightGreen) > 5)
+                Ui(Sub() c.Enabled = False)
+                Ui(Sub() c.ForeColor = Color.Pink)
+                Ui(Sub() c.Enabled = True)
+                Assert.True(Painted(c, Color.Pink) > 5)
+            Next
         End Sub)
     End Sub
 

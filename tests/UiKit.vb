@@ -88,6 +88,16 @@ Friend Module UiKit
         Return n
     End Function
 
+    ''' <summary>Counts the pixels near the colour, grabbing again until there are more than five or
+    ''' five seconds have passed, so a check waits for the control's repaint.</summary>
+    Function Painted(c As Control, col As Color) As Integer
+        Dim n = 0, watch = Stopwatch.StartNew()
+        Do
+            n = Count(Grab(c), col)
+        Loop Until n > 5 OrElse watch.ElapsedMilliseconds > 5000
+        Return n
+    End Function
+
     Sub MoveTo(c As Control, Optional x As Integer = -1, Optional y As Integer = -1)
         Dim p = Ui(Function() c.PointToScreen(New Point(If(x < 0, c.Width \ 2, x), If(y < 0, c.Height \ 2, y))))
         XTestFakeMotionEvent(Dpy, -1, p.X, p.Y, IntPtr.Zero)
