@@ -205,7 +205,7 @@ Public Class i68ShowviewBox
                 Me.Controls.Add(btnStop)
                 Me.Controls.Add(barScroll)
                 If ElementList.Count > 1 Then
-                    barScroll.Minimum = 1
+                    barScroll.Minimum = 0
                     barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = Math.Max(1, ElementList.Count / 5)
@@ -219,7 +219,7 @@ Public Class i68ShowviewBox
                 Me.Controls.Add(btnStop)
                 Me.Controls.Add(barScroll)
                 If ElementList.Count > 1 Then
-                    barScroll.Minimum = 1
+                    barScroll.Minimum = 0
                     barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = Math.Max(1, ElementList.Count / 5)
@@ -233,7 +233,7 @@ Public Class i68ShowviewBox
                 Me.Controls.Add(btnStop)
                 Me.Controls.Add(barScroll)
                 If ElementList.Count > 1 Then
-                    barScroll.Minimum = 1
+                    barScroll.Minimum = 0
                     barScroll.Maximum = ElementList.Count - 2 + Math.Max(1, ElementList.Count / 5)
                     barScroll.SmallChange = 1
                     barScroll.LargeChange = Math.Max(1, ElementList.Count / 5)

@@ -23,18 +23,36 @@ Public Class PreviewTests
         End Using
     End Function
 
+    ''' <summary>A tool's own preview of pictures alone, laid out as i68FifaShowviewBox lays out its own.</summary>
+    Private Class PicturesBox
+        Inherits i68ShowviewBox
+        Sub New(files As IEnumerable(Of String))
+            For Each fileName In files
+                AnalyzeFile(New FileInfo(fileName))
+            Next
+            DialogStyle = DialogStyles.ImagesOnly
+            CustomizeLayout()
+            CurrentElement = ElementList(0)
+            ShowCurrentElement()
+        End Sub
+    End Class
+
+    Private Shared Sub Png(fileName As String, col As Color)
+        Using png As New Bitmap(8, 8)
+            Using g = Graphics.FromImage(png)
+                g.Clear(col)
+            End Using
+            png.Save(fileName, ImageFormat.Png)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ShowviewBoxPagesThroughTextImagesTexturesAndPages()
         Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         Dim Place = Function(name As String) Path.Combine(dir, name)
         File.WriteAllText(Place("notes.txt"), "plain notes")
         File.WriteAllText(Place("work.log"), "città è già", System.Text.Encoding.UTF8)
-        Using png As New Bitmap(8, 8)
-            Using g = Graphics.FromImage(png)
-                g.Clear(Color.Red)
-            End Using
-            png.Save(Place("flag.png"), ImageFormat.Png)
-        End Using
+        Png(Place("flag.png"), Color.Red)
         File.WriteAllBytes(Place("ball.dds"), Dds(&H1F))
         Using w As New BinaryWriter(File.Create(Place("kit.rx3")))
             w.Write(System.Text.Encoding.ASCII.GetBytes("RX3S")) : w.Write(2)
@@ -75,5 +93,21 @@ Public Class PreviewTests
             Click(box.Controls.OfType(Of i68Button)().Single())
                                   End Sub, AddressOf box.ShowDialog)
         Assert.Equal(DialogResult.OK, result)
+
+        ' With pictures alone, the bar steps through the second and third, and its left end is the first.
+        Png(Place("blue.png"), Color.Blue)
+        Png(Place("lime.png"), Color.Lime)
+        Dim pictures As New PicturesBox({Place("flag.png"), Place("blue.png"), Place("lime.png")})
+        Run(pictures, Sub()
+            Dim picture = pictures.Controls.OfType(Of Panel)().Single(Function(p) p.GetType() Is GetType(Panel))
+            Dim bar = pictures.Controls.OfType(Of HScrollBar)().Single()
+            For Each col In {Color.Blue, Color.Lime}
+                Click(bar, bar.Width - 6, bar.Height \ 2)
+                Assert.True(Count(Grab(picture), col) > 1000)
+            Next
+            Click(bar, 6, bar.Height \ 2)
+            Click(bar, 6, bar.Height \ 2)
+            Assert.True(Count(Grab(picture), Color.Red) > 1000)
+                               End Sub, AddressOf pictures.ShowDialog)
     End Sub
 End Class
