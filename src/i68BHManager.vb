@@ -95,12 +95,15 @@ Public Class i68BHManager
 
     Public Function ReadFile() As Boolean
 
+        Dim fs As FileStream = Nothing
+
         Try
 
             ' Valida existência de arquivo
             If Not File.Exists(FileName) Then Return False
+            ' A manager built from the index name opens its archive here.
+            If IsNothing(BigFile) Then BigFile = New FifaLibrary.FifaBigFile(BigFileName)
 
-            Dim fs As FileStream
             Dim br As BinaryReader
             Dim current As Integer
 
@@ -154,6 +157,7 @@ Public Class i68BHManager
 
         Catch ex As Exception
 
+            If Not IsNothing(fs) Then fs.Close()
             Return False
 
         End Try
@@ -170,6 +174,7 @@ Public Class i68BHManager
     ''' </summary>
     Public Function Regenerate(ByVal regmode As i68FifaManager.RegenerationModes) As Boolean
 
+        If IsNothing(BigFile) Then BigFile = New FifaLibrary.FifaBigFile(BigFileName)
         Dim filename As String = i68Utilities.SetExtension(BigFile.PhysicalName, ".bh")
 
         Dim size As Integer = BigFile.NFiles

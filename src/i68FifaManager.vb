@@ -1833,9 +1833,11 @@ Public Module i68FifaManager
                 Else
                     Return False
                 End If
+            Else
+                Return False
             End If
 
-            myBHFile.SaveFile()
+            If Not myBHFile.SaveFile() Then Return False
 
         Catch ex As Exception
             Return False
@@ -1864,9 +1866,11 @@ Public Module i68FifaManager
                 Else
                     Return False
                 End If
+            Else
+                Return False
             End If
 
-            myBHFile.SaveFile()
+            If Not myBHFile.SaveFile() Then Return False
 
         Catch ex As Exception
             Return False

@@ -166,6 +166,14 @@ Public Class GameArchiveTests
         Assert.Equal({"data/sceneassets/kit/kit_1_0_0.rx3"}, VisibleNames(ball.BigFile))
         Assert.True(RestoreFileReference(ball))
         Assert.Equal(bh, IO.File.ReadAllBytes(root & "\Game\data.bh"))
+
+        ' A manager built from the index name reads it too; an index that can't be read fails.
+        Dim named As New i68BHManager(root & "/Game/data.bh")
+        Assert.True(named.ReadFile())
+        Assert.Equal(ball.BigFile.Headers.Select(Function(h) h.Name), named.NamesList)
+        IO.File.Delete(root & "\Game\data.bh")
+        Assert.False(RemoveFileReference(ball))
+        Assert.False(RestoreFileReference(ball))
     End Sub
 
     <Fact>
