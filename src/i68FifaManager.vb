@@ -1607,7 +1607,7 @@ Public Module i68FifaManager
                     myFiles = myFiles.Union(SearchFiles(GamePath & "\data\ui\imgAssets\heads", "*.big", _
                                                         IO.SearchOption.TopDirectoryOnly)).ToArray()
                     If Directory.Exists(GamePath & "\data\ui\imgAssets\heads_patch") Then
-                        myFiles = myFiles.Union(SearchFiles(GamePath & "\data\ui\imgAssets\youthheads", "*.big", _
+                        myFiles = myFiles.Union(SearchFiles(GamePath & "\data\ui\imgAssets\heads_patch", "*.big", _
                                                         IO.SearchOption.TopDirectoryOnly)).ToArray()
                     End If
 

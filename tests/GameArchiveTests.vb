@@ -88,6 +88,13 @@ Public Class GameArchiveTests
         Assert.True(InitializeFifaEnvironment())
         Assert.Equal({"data.big", "heads.big", "patch.big"}, FifaBigFiles.Select(Function(b) Path.GetFileName(b.PhysicalName)).OrderBy(Function(n) n))
         Assert.Equal(4, FifaBigFiles.Sum(Function(b) b.NFiles))
+
+        ' FIFA 16 keeps its folders in GamePath; a heads_patch folder holds patched heads.
+        GameVersion = GameVersions.Fifa16
+        WriteBig(root & "\data\ui\imgAssets\heads\heads.big", "data/ui/imgAssets/heads/p1.dds")
+        WriteBig(root & "\data\ui\imgAssets\heads_patch\heads_patch.big", "data/ui/imgAssets/heads/p2.dds")
+        Assert.True(InitializeFifaEnvironment())
+        Assert.Contains("heads_patch.big", FifaBigFiles.Select(Function(b) Path.GetFileName(b.PhysicalName)))
     End Sub
 
     <Fact>
