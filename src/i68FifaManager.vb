@@ -2192,13 +2192,13 @@ Public Module i68FifaManager
     Public Function ExtractLocalFile(ByVal filename As String, ByVal path As String) As Boolean
         Try
             Dim myFifaFile As FifaFile
-            ' As in GetFifaName, the 5 characters of "Game\" are skipped, so the archive name
-            ' starts with "data/".
-            Dim myIndex As Integer = InStr(filename, "Game\data\", CompareMethod.Binary)
-            Dim myFileName As String = ReplaceBackSlashesWithSlashes(Mid(filename, myIndex + 5))
+            ' GetFifaName gives the archive name, starting with "data/", for each game version.
+            ' As in ExtractAllLocalDBFiles, locale.big lies under GamePath\Game except for Fifa15
+            ' and Fifa16.
+            Dim myFileName As String = GetFifaName(filename)
 
             Console.WriteLine(myFileName)
-            Dim localized_bigfilename As String = GamePath & "\Game\data\loc\locale.big"
+            Dim localized_bigfilename As String = GamePath & If(GameVersion = GameVersions.Fifa15 Or GameVersion = GameVersions.Fifa16, "", "\Game") & "\data\loc\locale.big"
             Dim locale_bigbackup As String = System.IO.Path.ChangeExtension(localized_bigfilename, ".bak")
             If System.IO.File.Exists(localized_bigfilename) And Not System.IO.File.Exists(locale_bigbackup) Then
                 System.IO.File.Copy(localized_bigfilename, System.IO.Path.ChangeExtension(localized_bigfilename, ".bak"), True)

@@ -144,6 +144,12 @@ Public Class GameArchiveTests
         Assert.Equal(0, New FifaBigFile(locale).NFiles)
         Assert.Equal(4, New FifaBigFile(root & "\Game\data\loc\locale.bak").NFiles)
         Assert.False(ExtractLocalFile(root & "\Game\data\loc\readme.txt", root & "\Game"))
+
+        ' FIFA 15 keeps locale.big in GamePath\data\loc.
+        GameVersion = GameVersions.Fifa15
+        WriteBig(root & "\data\loc\locale.big", "data/loc/ita_it.db")
+        Assert.True(ExtractLocalFile(root & "\data\loc\ita_it.db", root))
+        Assert.Equal("data/loc/ita_it.db", IO.File.ReadAllText(root & "\data\loc\ita_it.db"))
     End Sub
 
     <Fact>
