@@ -1283,7 +1283,7 @@ Public Module i68FifaManager
                 updDBfilename = localizedRootdir & myLocalization.ToString & "_upd.db"
                 updXMLfilename = localizedRootdir & myLocalization.ToString & "_upd-meta.xml"
 
-                DBfile = New FifaFile(locale_bigfile.GetArchivedFile(DBfilename, True))
+                DBfile = locale_bigfile.GetArchivedFile(DBfilename, True)
 
                 If Not IsNothing(DBfile) Then
                     ' A file is exported first and its archive entry is deleted only after a
@@ -1296,7 +1296,7 @@ Public Module i68FifaManager
                     End If
                 End If
 
-                XMLfile = New FifaFile(locale_bigfile.GetArchivedFile(XMLfilename, True))
+                XMLfile = locale_bigfile.GetArchivedFile(XMLfilename, True)
 
                 If Not IsNothing(XMLfile) Then
                     If XMLfile.Export(myExportPath) Then
@@ -1309,7 +1309,7 @@ Public Module i68FifaManager
                 ' The patch archive is searched for the same names. Only deletions from this
                 ' archive set needToSaveTable.
                 If Not IsNothing(patch_bigfile) Then
-                    DBfile = New FifaFile(patch_bigfile.GetArchivedFile(DBfilename, True))
+                    DBfile = patch_bigfile.GetArchivedFile(DBfilename, True)
                     If Not IsNothing(DBfile) Then
                         If DBfile.Export(myExportPath) Then
                             If patch_bigfile.Delete(DBfilename) Then
@@ -1319,7 +1319,7 @@ Public Module i68FifaManager
                         End If
                     End If
 
-                    XMLfile = New FifaFile(patch_bigfile.GetArchivedFile(XMLfilename, True))
+                    XMLfile = patch_bigfile.GetArchivedFile(XMLfilename, True)
                     If Not IsNothing(XMLfile) Then
                         If XMLfile.Export(myExportPath) Then
                             If patch_bigfile.Delete(XMLfilename) Then
@@ -1333,7 +1333,7 @@ Public Module i68FifaManager
                 ' The "_upd" variants are extracted only for Fifa15, and only from locale.big.
                 If GameVersion = GameVersions.Fifa15 Then
 
-                    updDBfile = New FifaFile(locale_bigfile.GetArchivedFile(updDBfilename, True))
+                    updDBfile = locale_bigfile.GetArchivedFile(updDBfilename, True)
 
                     If Not IsNothing(updDBfile) Then
                         If updDBfile.Export(myExportPath) Then
@@ -1343,7 +1343,7 @@ Public Module i68FifaManager
                         End If
                     End If
 
-                    updXMLfile = New FifaFile(locale_bigfile.GetArchivedFile(updXMLfilename, True))
+                    updXMLfile = locale_bigfile.GetArchivedFile(updXMLfilename, True)
 
                     If Not IsNothing(updXMLfile) Then
                         If updXMLfile.Export(myExportPath) Then
