@@ -1571,6 +1571,8 @@ Public Module i68FifaManager
                     IsLocalDBChanged = True
                 End If
 
+            Else
+                Return False
             End If
 
         Catch ex As Exception

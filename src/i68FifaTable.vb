@@ -164,12 +164,18 @@ Public Class i68FifaTable
     ''' those columns in count and name, or nothing is changed and False is returned.
     ''' </summary>
     Public Function Import(fullfilename As String) As Boolean
+        ' A failed import puts back the rows the table held before it.
+        Dim OldData As DataTable = DataTable.Copy()
+        Dim srImportFile As StreamReader = Nothing
         Try
             Dim usUnicode As New UnicodeEncoding()
-            Dim srImportFile As New StreamReader(fullfilename, usUnicode)
+            srImportFile = New StreamReader(fullfilename, usUnicode)
 
             Dim line As String = srImportFile.ReadLine()
-            If Nothing Is line Then Return False
+            If Nothing Is line Then
+                srImportFile.Close()
+                Return False
+            End If
             ' Fields are counted as tabs plus one, so "a<TAB>b<TAB>c" gives 3. An empty header
             ' line throws in Substring and ends in False through the catch.
             Dim nTokens As Integer = 1
@@ -223,6 +229,10 @@ Public Class i68FifaTable
 
             Return True
         Catch ex As Exception
+            If Not IsNothing(srImportFile) Then srImportFile.Close()
+            DataTable.Clear()
+            DataTable.EndLoadData()
+            DataTable.Merge(OldData)
             Return False
         End Try
     End Function
@@ -300,12 +310,16 @@ Public Class i68FifaTable
     ''' the DataTable should have none yet; a repeated name throws and Load returns False.
     ''' </summary>
     Public Function Load(fullfilename As String) As Boolean
+        Dim srImportFile As StreamReader = Nothing
         Try
             Dim usUnicode As New UnicodeEncoding()
-            Dim srImportFile As New StreamReader(fullfilename, usUnicode)
+            srImportFile = New StreamReader(fullfilename, usUnicode)
 
             Dim line As String = srImportFile.ReadLine()
-            If Nothing Is line Then Return False
+            If Nothing Is line Then
+                srImportFile.Close()
+                Return False
+            End If
             Dim nTokens As Integer = 1
 
             Dim pos As Integer = 0
@@ -342,6 +356,7 @@ Public Class i68FifaTable
             srImportFile.Close()
 
         Catch ex As Exception
+            If Not IsNothing(srImportFile) Then srImportFile.Close()
             Return False
         End Try
         Return True

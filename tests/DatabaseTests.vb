@@ -93,6 +93,14 @@ Public Class DatabaseTests
         Assert.Equal({301, 302}, Fifa14Installation.Rows("players", "").Select(Function(r) CInt(r("playerid"))))
         Assert.Equal(7, Fifa14Installation.Rows("players", "playerid=302")(0)("preferredposition2"))
 
+        ' A row with too few fields: nothing is imported, the failure is reported and the rows stay.
+        players = Fifa14Installation.DropFile("players.txt", Encoding.Unicode, String.Join(vbTab, columns), "303" & vbTab & "1")
+        Assert.True(i68FifaManager.DetectDataFile(players))
+        Assert.False(i68FifaManager.ImportTableFile(players))
+        Dim table As New i68FifaTable With {.DataTable = i68FifaManager.MainDatabase.GetTable("players").ConvertToDataTable()}
+        Assert.False(table.Import(players.SourceFullName))
+        Assert.Equal({301, 302}, table.DataTable.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("playerid"))))
+
         Dim strings = Fifa14Installation.DropFile("LanguageStrings.txt", Encoding.Unicode, "hashid" & vbTab & "stringid" & vbTab & "sourcetext")
         Assert.True(i68FifaManager.DetectDataFile(strings))
         Assert.True(strings.IsLocalDBTableFile)
