@@ -288,7 +288,7 @@ Public Class i68FifaTable
                 Return True
         End Select
         If Left(TableName, 6) = "career" Then
-            If Left(TableName, 5) = "names" Then
+            If Right(TableName, 5) = "names" Then
                 IsHighRisk = True
             Else
                 Return False

@@ -116,6 +116,9 @@ Public Class DatabaseTests
         Dim highRisk As Boolean = False
         Assert.True(table.IsMergeable(highRisk))
         Assert.False(highRisk)
+        Dim names As New i68FifaTable With {.TableFile = New FileInfo("career_firstnames.txt")}
+        Assert.True(names.IsMergeable(highRisk))
+        Assert.True(highRisk)
         Assert.True(table.Merge(i68FifaManager.MergingModes.AddOverwrite))
         Assert.True(i68FifaManager.IsMainDBChanged)
         Assert.Equal("Brandt", Fifa14Installation.Rows("manager", "teamid=101")(0)("surname"))
