@@ -568,7 +568,6 @@ Public Class i68FifaAsset
                 End If
             End If
 
-            ' Unlike the other blocks, this one has no Else branch.
             If InStr(File.FullName, "league512") > 0 Then
                 FileLength = File.Length
                 If (FileLength >= 65664 And FileLength <= 65672) OrElse (FileLength >= 349312 And FileLength <= 349320) Then
@@ -578,6 +577,9 @@ Public Class i68FifaAsset
                     ElseIf InStr(File.FullName, "light") <> 0 Then
                         RelativeFifaName = "data\ui\imgassets\league\light\" & File.Name
                         LogoType = "league logo 512x128 light"
+                    Else
+                        RelativeFifaName = "data\ui\imgassets\league\" & File.Name
+                        LogoType = "league logo 512x128"
                     End If
                     Return True
                 End If

@@ -498,9 +498,6 @@ Public Module i68FifaManager
                         Dim myLogoType As String = ""
                         If myAsset.IsLogoFile(myLogoType) Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
-                            ' IsLogoFile can return True with a type containing none of "team",
-                            ' "league" or "trophy". The file is then still accepted, but no log
-                            ' line is written.
                             If InStr(myLogoType, "team") Then
                                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                                     Logger.WriteLine("identificato logo squadra compatibile.")

@@ -239,6 +239,14 @@ Public Class GameArchiveTests
             Assert.Equal(pair.Value IsNot Nothing, DetectCompliantFile(f))
             Assert.Equal(If(pair.Value Is Nothing, Nothing, pair.Value & pair.Key), f.RelativeFifaName)
         Next
+
+        ' A 512x128 league logo in neither a dark nor a light folder.
+        Dim logo = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "league512", "l13.dds")
+        Directory.CreateDirectory(Path.GetDirectoryName(logo))
+        IO.File.WriteAllBytes(logo, New Byte(349311) {})
+        Dim league As New i68FifaFile With {.FileInfo = New FileInfo(logo)}
+        Assert.True(DetectCompliantFile(league))
+        Assert.Equal("data\ui\imgassets\league\l13.dds", league.RelativeFifaName)
     End Sub
 
     <Fact>
