@@ -1823,10 +1823,10 @@ Public Class i68FifaScript
                         ElseIf column.ColumnName = keycolumn Then
                             Continue For
                         End If
+                        ' A column the import lacks is left as it was.
                         Try
                             found(column.ColumnName) = original(column.ColumnName)
                         Catch ex As Exception
-                            Debugger.Break()
                         End Try
                     Next
                     If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
