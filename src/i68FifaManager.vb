@@ -498,9 +498,6 @@ Public Module i68FifaManager
                         Dim myLogoType As String = ""
                         If myAsset.IsLogoFile(myLogoType) Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
-                            ' IsLogoFile can return True with a type containing none of "team",
-                            ' "league" or "trophy". The file is then still accepted, but no log
-                            ' line is written.
                             If InStr(myLogoType, "team") Then
                                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                                     Logger.WriteLine("identificato logo squadra compatibile.")
@@ -1283,7 +1280,7 @@ Public Module i68FifaManager
                 updDBfilename = localizedRootdir & myLocalization.ToString & "_upd.db"
                 updXMLfilename = localizedRootdir & myLocalization.ToString & "_upd-meta.xml"
 
-                DBfile = New FifaFile(locale_bigfile.GetArchivedFile(DBfilename, True))
+                DBfile = locale_bigfile.GetArchivedFile(DBfilename, True)
 
                 If Not IsNothing(DBfile) Then
                     ' A file is exported first and its archive entry is deleted only after a
@@ -1296,7 +1293,7 @@ Public Module i68FifaManager
                     End If
                 End If
 
-                XMLfile = New FifaFile(locale_bigfile.GetArchivedFile(XMLfilename, True))
+                XMLfile = locale_bigfile.GetArchivedFile(XMLfilename, True)
 
                 If Not IsNothing(XMLfile) Then
                     If XMLfile.Export(myExportPath) Then
@@ -1309,7 +1306,7 @@ Public Module i68FifaManager
                 ' The patch archive is searched for the same names. Only deletions from this
                 ' archive set needToSaveTable.
                 If Not IsNothing(patch_bigfile) Then
-                    DBfile = New FifaFile(patch_bigfile.GetArchivedFile(DBfilename, True))
+                    DBfile = patch_bigfile.GetArchivedFile(DBfilename, True)
                     If Not IsNothing(DBfile) Then
                         If DBfile.Export(myExportPath) Then
                             If patch_bigfile.Delete(DBfilename) Then
@@ -1319,7 +1316,7 @@ Public Module i68FifaManager
                         End If
                     End If
 
-                    XMLfile = New FifaFile(patch_bigfile.GetArchivedFile(XMLfilename, True))
+                    XMLfile = patch_bigfile.GetArchivedFile(XMLfilename, True)
                     If Not IsNothing(XMLfile) Then
                         If XMLfile.Export(myExportPath) Then
                             If patch_bigfile.Delete(XMLfilename) Then
@@ -1333,7 +1330,7 @@ Public Module i68FifaManager
                 ' The "_upd" variants are extracted only for Fifa15, and only from locale.big.
                 If GameVersion = GameVersions.Fifa15 Then
 
-                    updDBfile = New FifaFile(locale_bigfile.GetArchivedFile(updDBfilename, True))
+                    updDBfile = locale_bigfile.GetArchivedFile(updDBfilename, True)
 
                     If Not IsNothing(updDBfile) Then
                         If updDBfile.Export(myExportPath) Then
@@ -1343,7 +1340,7 @@ Public Module i68FifaManager
                         End If
                     End If
 
-                    updXMLfile = New FifaFile(locale_bigfile.GetArchivedFile(updXMLfilename, True))
+                    updXMLfile = locale_bigfile.GetArchivedFile(updXMLfilename, True)
 
                     If Not IsNothing(updXMLfile) Then
                         If updXMLfile.Export(myExportPath) Then
@@ -1571,6 +1568,8 @@ Public Module i68FifaManager
                     IsLocalDBChanged = True
                 End If
 
+            Else
+                Return False
             End If
 
         Catch ex As Exception
@@ -1607,7 +1606,7 @@ Public Module i68FifaManager
                     myFiles = myFiles.Union(SearchFiles(GamePath & "\data\ui\imgAssets\heads", "*.big", _
                                                         IO.SearchOption.TopDirectoryOnly)).ToArray()
                     If Directory.Exists(GamePath & "\data\ui\imgAssets\heads_patch") Then
-                        myFiles = myFiles.Union(SearchFiles(GamePath & "\data\ui\imgAssets\youthheads", "*.big", _
+                        myFiles = myFiles.Union(SearchFiles(GamePath & "\data\ui\imgAssets\heads_patch", "*.big", _
                                                         IO.SearchOption.TopDirectoryOnly)).ToArray()
                     End If
 
@@ -1833,9 +1832,11 @@ Public Module i68FifaManager
                 Else
                     Return False
                 End If
+            Else
+                Return False
             End If
 
-            myBHFile.SaveFile()
+            If Not myBHFile.SaveFile() Then Return False
 
         Catch ex As Exception
             Return False
@@ -1864,9 +1865,11 @@ Public Module i68FifaManager
                 Else
                     Return False
                 End If
+            Else
+                Return False
             End If
 
-            myBHFile.SaveFile()
+            If Not myBHFile.SaveFile() Then Return False
 
         Catch ex As Exception
             Return False
@@ -2188,13 +2191,13 @@ Public Module i68FifaManager
     Public Function ExtractLocalFile(ByVal filename As String, ByVal path As String) As Boolean
         Try
             Dim myFifaFile As FifaFile
-            ' As in GetFifaName, the 5 characters of "Game\" are skipped, so the archive name
-            ' starts with "data/".
-            Dim myIndex As Integer = InStr(filename, "Game\data\", CompareMethod.Binary)
-            Dim myFileName As String = ReplaceBackSlashesWithSlashes(Mid(filename, myIndex + 5))
+            ' GetFifaName gives the archive name, starting with "data/", for each game version.
+            ' As in ExtractAllLocalDBFiles, locale.big lies under GamePath\Game except for Fifa15
+            ' and Fifa16.
+            Dim myFileName As String = GetFifaName(filename)
 
             Console.WriteLine(myFileName)
-            Dim localized_bigfilename As String = GamePath & "\Game\data\loc\locale.big"
+            Dim localized_bigfilename As String = GamePath & If(GameVersion = GameVersions.Fifa15 Or GameVersion = GameVersions.Fifa16, "", "\Game") & "\data\loc\locale.big"
             Dim locale_bigbackup As String = System.IO.Path.ChangeExtension(localized_bigfilename, ".bak")
             If System.IO.File.Exists(localized_bigfilename) And Not System.IO.File.Exists(locale_bigbackup) Then
                 System.IO.File.Copy(localized_bigfilename, System.IO.Path.ChangeExtension(localized_bigfilename, ".bak"), True)

@@ -88,6 +88,13 @@ Public Class GameArchiveTests
         Assert.True(InitializeFifaEnvironment())
         Assert.Equal({"data.big", "heads.big", "patch.big"}, FifaBigFiles.Select(Function(b) Path.GetFileName(b.PhysicalName)).OrderBy(Function(n) n))
         Assert.Equal(4, FifaBigFiles.Sum(Function(b) b.NFiles))
+
+        ' FIFA 16 keeps its folders in GamePath; a heads_patch folder holds patched heads.
+        GameVersion = GameVersions.Fifa16
+        WriteBig(root & "\data\ui\imgAssets\heads\heads.big", "data/ui/imgAssets/heads/p1.dds")
+        WriteBig(root & "\data\ui\imgAssets\heads_patch\heads_patch.big", "data/ui/imgAssets/heads/p2.dds")
+        Assert.True(InitializeFifaEnvironment())
+        Assert.Contains("heads_patch.big", FifaBigFiles.Select(Function(b) Path.GetFileName(b.PhysicalName)))
     End Sub
 
     <Fact>
@@ -137,6 +144,12 @@ Public Class GameArchiveTests
         Assert.Equal(0, New FifaBigFile(locale).NFiles)
         Assert.Equal(4, New FifaBigFile(root & "\Game\data\loc\locale.bak").NFiles)
         Assert.False(ExtractLocalFile(root & "\Game\data\loc\readme.txt", root & "\Game"))
+
+        ' FIFA 15 keeps locale.big in GamePath\data\loc.
+        GameVersion = GameVersions.Fifa15
+        WriteBig(root & "\data\loc\locale.big", "data/loc/ita_it.db")
+        Assert.True(ExtractLocalFile(root & "\data\loc\ita_it.db", root))
+        Assert.Equal("data/loc/ita_it.db", IO.File.ReadAllText(root & "\data\loc\ita_it.db"))
     End Sub
 
     <Fact>
@@ -166,6 +179,14 @@ Public Class GameArchiveTests
         Assert.Equal({"data/sceneassets/kit/kit_1_0_0.rx3"}, VisibleNames(ball.BigFile))
         Assert.True(RestoreFileReference(ball))
         Assert.Equal(bh, IO.File.ReadAllBytes(root & "\Game\data.bh"))
+
+        ' A manager built from the index name reads it too; an index that can't be read fails.
+        Dim named As New i68BHManager(root & "/Game/data.bh")
+        Assert.True(named.ReadFile())
+        Assert.Equal(ball.BigFile.Headers.Select(Function(h) h.Name), named.NamesList)
+        IO.File.Delete(root & "\Game\data.bh")
+        Assert.False(RemoveFileReference(ball))
+        Assert.False(RestoreFileReference(ball))
     End Sub
 
     <Fact>
@@ -218,6 +239,14 @@ Public Class GameArchiveTests
             Assert.Equal(pair.Value IsNot Nothing, DetectCompliantFile(f))
             Assert.Equal(If(pair.Value Is Nothing, Nothing, pair.Value & pair.Key), f.RelativeFifaName)
         Next
+
+        ' A 512x128 league logo in neither a dark nor a light folder.
+        Dim logo = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "league512", "l13.dds")
+        Directory.CreateDirectory(Path.GetDirectoryName(logo))
+        IO.File.WriteAllBytes(logo, New Byte(349311) {})
+        Dim league As New i68FifaFile With {.FileInfo = New FileInfo(logo)}
+        Assert.True(DetectCompliantFile(league))
+        Assert.Equal("data\ui\imgassets\league\l13.dds", league.RelativeFifaName)
     End Sub
 
     <Fact>
