@@ -32,7 +32,7 @@ Public Class i68RARManager
 #Region " Methods "
 
     ''' <summary>
-    ''' Returns Nothing in every case, whether extraction succeeds or fails.
+    ''' Returns Nothing when extraction succeeds, and the error's message when it fails.
     ''' </summary>
     Public Function ExtractFiles() As String
 
@@ -64,7 +64,7 @@ Public Class i68RARManager
 
         Catch ex As Exception
 
-            Return Nothing
+            Return ex.Message
 
         End Try
 
@@ -128,7 +128,7 @@ Public Class i68RARManager
 
     ''' <summary>
     ''' Adds file entry paths to FileList without clearing it first, so repeated calls add the
-    ''' same paths again. Returns Nothing in every case.
+    ''' same paths again. Returns Nothing, or the error's message when listing fails.
     ''' </summary>
     Public Function GetFileList() As String
 
@@ -152,7 +152,7 @@ Public Class i68RARManager
 
         Catch ex As Exception
 
-            Return Nothing
+            Return ex.Message
 
         End Try
     End Function

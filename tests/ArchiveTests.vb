@@ -19,16 +19,20 @@ Public Class ArchiveTests
     Public Sub ListsAndExtractsZip()
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         Dim rar As New i68RARManager(MakeZip(folder))
-        rar.GetFileList()
+        Assert.Null(rar.GetFileList())
         Assert.Equal({"kits/kit_1.txt", "readme.txt"}, rar.FileList.ToArray())
         rar.TargetPath = Path.Combine(folder, "out")
         Assert.True(rar.ExtractFiles("KIT_"))
         Assert.True(File.Exists(Path.Combine(folder, "out", "kits", "kit_1.txt")))
         Assert.False(File.Exists(Path.Combine(folder, "out", "readme.txt")))
         rar.TargetPath = Path.Combine(folder, "all")
-        rar.ExtractFiles()
+        Assert.Null(rar.ExtractFiles())
         Assert.Equal("one", File.ReadAllText(Path.Combine(folder, "all", "kits", "kit_1.txt")))
         Assert.Equal("two", File.ReadAllText(Path.Combine(folder, "all", "readme.txt")))
+        ' A missing archive reports its error instead of the Nothing of success.
+        Dim missing As New i68RARManager(Path.Combine(folder, "missing.zip"))
+        Assert.NotNull(missing.GetFileList())
+        Assert.NotNull(missing.ExtractFiles())
     End Sub
 
     ' A tar whose second entry climbs out of the target folder: that entry is skipped.
