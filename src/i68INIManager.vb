@@ -97,8 +97,8 @@ Public Class i68INIManager
     End Sub
 
     ''' <summary>
-    ''' Returns the remainder of the first line containing "key=", ignoring sections. Returns
-    ''' Nothing when no line matches or the file cannot be read.
+    ''' Returns the remainder of the first line that starts, after any indent, with "key=",
+    ''' ignoring sections. Returns Nothing when no line matches or the file cannot be read.
     ''' </summary>
     Public Function ReadUTF8Key(ByVal searchingkey As Object) As String
 
@@ -111,8 +111,8 @@ Public Class i68INIManager
             Do Until sr.Peek = -1
                 leituralida = sr.ReadLine
                 ind = InStr(leituralida, searchingkey & "=")
-                If ind > 0 Then
-                    keyreturned = Right(leituralida, Len(leituralida) - Len(searchingkey) - 1)
+                If ind > 0 AndAlso Left(leituralida, ind - 1).Trim() = "" Then
+                    keyreturned = Mid(leituralida, ind + Len(searchingkey & "="))
                     Exit Do
                 End If
             Loop

@@ -36,6 +36,8 @@ Public Class HelperTests
             Assert.True(ini.KeyReadError)
             ini.ClearError()
             Assert.False(ini.KeyReadError)
+            File.WriteAllText(ini.FileName, "[S]" & vbLf & "NotWaiting=No" & vbLf & "  Waiting=Pronto" & vbLf)
+            Assert.Equal("Pronto", ini.ReadUTF8Key("Waiting"))
         Finally
             File.Delete(ini.FileName)
         End Try
