@@ -34,9 +34,9 @@ Public Class i68LOGManager
 
         Try
 
-            Dim oWrite As New System.IO.StreamWriter(FileName, False, System.Text.Encoding.UTF8)
-            oWrite.WriteLine(Text)
-            oWrite.Close()
+            Using oWrite As New System.IO.StreamWriter(FileName, False, System.Text.Encoding.UTF8)
+                oWrite.WriteLine(Text)
+            End Using
 
         Catch ex As Exception
 
@@ -75,9 +75,9 @@ Public Class i68LOGManager
 
         Try
 
-            Dim oWrite As New System.IO.StreamWriter(FileName, True, System.Text.Encoding.UTF8)
-            oWrite.WriteLine(Text)
-            oWrite.Close()
+            Using oWrite As New System.IO.StreamWriter(FileName, True, System.Text.Encoding.UTF8)
+                oWrite.WriteLine(Text)
+            End Using
 
         Catch ex As Exception
 
@@ -92,9 +92,9 @@ Public Class i68LOGManager
 
         Try
 
-            Dim oWrite As New System.IO.StreamWriter(FileName, True, System.Text.Encoding.UTF8)
-            oWrite.WriteLine("**************************************************")
-            oWrite.Close()
+            Using oWrite As New System.IO.StreamWriter(FileName, True, System.Text.Encoding.UTF8)
+                oWrite.WriteLine("**************************************************")
+            End Using
 
         Catch ex As Exception
 
