@@ -493,7 +493,7 @@ Public Module i68Utilities
             ' other flag are cleared, and System is set.
             File.SetAttributes(FileName, IO.FileAttributes.System)
         Catch ex As Exception
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
             Return False
         End Try
         Return True
@@ -520,7 +520,7 @@ Public Module i68Utilities
         Next
         For Each Dir As IO.DirectoryInfo In dirs
             Try
-                RemoveReadOnlyAttribute(Dir.FullName)
+                If Not RemoveReadOnlyAttribute(Dir.FullName) Then Return False
             Catch ex As Exception
                 Return False
             End Try
@@ -547,7 +547,7 @@ Public Module i68Utilities
         Next
         For Each Dir As IO.DirectoryInfo In dirs
             Try
-                RemoveSystemAttribute(Dir.FullName)
+                If Not RemoveSystemAttribute(Dir.FullName) Then Return False
             Catch ex As Exception
                 Return False
             End Try

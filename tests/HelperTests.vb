@@ -134,6 +134,13 @@ Public Class HelperTests
         File.WriteAllText(file1, "x")
         File.SetAttributes(file1, FileAttributes.ReadOnly)
         Assert.True(IsReadOnly(file1))
+        ' An immutable file in the subfolder can't change: the walk reports it.
+        Process.Start("chattr", "+i " & file1).WaitForExit()
+        Try
+            Assert.False(RemoveReadOnlyAttribute(folder))
+        Finally
+            Process.Start("chattr", "-i " & file1).WaitForExit()
+        End Try
         Assert.True(RemoveReadOnlyAttribute(folder))
         Assert.False(IsReadOnly(file1))
         Assert.True(SetHiddenAttribute(file1))
