@@ -753,20 +753,22 @@ Public Module i68Utilities
         Dim res As New Dictionary(Of String, String)
         Dim SpecialFolderList As New ArrayList
 
-        SpecialFolderList.AddRange(New String() {Environment.SpecialFolder.Personal.ToString(),
-                                                 Environment.SpecialFolder.Recent.ToString(),
-                                                 Environment.SpecialFolder.Favorites.ToString(),
+        SpecialFolderList.AddRange(New String() {Environment.GetFolderPath(Environment.SpecialFolder.Personal),
+                                                 Environment.GetFolderPath(Environment.SpecialFolder.Recent),
+                                                 Environment.GetFolderPath(Environment.SpecialFolder.Favorites),
                                                  My.Computer.FileSystem.SpecialDirectories.Desktop.ToString(),
                                                  My.Computer.FileSystem.SpecialDirectories.MyDocuments})
 
         For Each str As String In SpecialFolderList
+            ' GetFolderPath gives "" for a folder this system does not have.
+            If str = "" Then Continue For
             Dim dInfo As New DirectoryInfo(str)
             Try
                 For Each fi As FileInfo In dInfo.EnumerateFiles
                     Try
-                        If fi.Name = filename Then
-                            ' Keys are file names and every hit has the name filename, so a second
-                            ' hit throws ArgumentException, which no handler here catches.
+                        If fi.Name = filename AndAlso Not res.ContainsKey(fi.Name) Then
+                            ' Keys are file names and every hit has the name filename, so only
+                            ' the first hit is kept.
                             res.Add(fi.Name, fi.DirectoryName)
                         End If
                     Catch ex As UnauthorizedAccessException
@@ -789,9 +791,9 @@ Public Module i68Utilities
                     Try
                         For Each fi As FileInfo In dInfo.EnumerateFiles
                             Try
-                                If fi.Name = filename Then
-                                    ' Keyed by file name, so a second hit with the same name
-                                    ' throws ArgumentException out of the method.
+                                If fi.Name = filename AndAlso Not res.ContainsKey(fi.Name) Then
+                                    ' Keyed by file name, so only the first hit with the name is
+                                    ' kept.
                                     res.Add(fi.Name, fi.DirectoryName)
                                 End If
                             Catch ex As UnauthorizedAccessException
@@ -804,7 +806,7 @@ Public Module i68Utilities
                                 ' case-sensitive name.
                                 For Each sfi As FileInfo In di.EnumerateFiles("*", IO.SearchOption.AllDirectories)
                                     Try
-                                        If sfi.Name = filename Then
+                                        If sfi.Name = filename AndAlso Not res.ContainsKey(sfi.Name) Then
                                             res.Add(sfi.Name, sfi.DirectoryName)
                                         End If
                                     Catch ex As UnauthorizedAccessException
