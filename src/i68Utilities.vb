@@ -980,12 +980,12 @@ Public Module i68Utilities
             ' Any network or read error returns Nothing rather than partial text.
             Return Nothing
         End Try
-        str = Regex.Replace(str, "<!(.|\s)*?>", "")
-        ' This pattern is case-sensitive, so only lowercase tag names match.
-        str = Regex.Replace(str, "</?[a-z][a-z0-9]*[^<>]*>", "")
-        str = Regex.Replace(str, "<!--(.|\s)*?-->", "")
+        ' Script and style blocks go first, with their bodies, before the tags are stripped.
         str = Regex.Replace(str, "<script.*?</script>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
         str = Regex.Replace(str, "<style.*?</style>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+        str = Regex.Replace(str, "<!(.|\s)*?>", "")
+        str = Regex.Replace(str, "</?[a-z][a-z0-9]*[^<>]*>", "", RegexOptions.IgnoreCase)
+        str = Regex.Replace(str, "<!--(.|\s)*?-->", "")
         Return str
     End Function
 

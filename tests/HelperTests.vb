@@ -188,7 +188,7 @@ Public Class HelperTests
                     While server.IsListening
                         Dim ctx = server.GetContext()
                         If ctx.Request.Url.AbsolutePath = "/page" Then
-                            Dim body = System.Text.Encoding.UTF8.GetBytes("<html><body><p>Serie A</p><!-- note --></body></html>")
+                            Dim body = System.Text.Encoding.UTF8.GetBytes("<html><head><style>p {}</style><script>go()</script></head><body><P>Serie A</P><!-- note --></body></html>")
                             ctx.Response.ContentType = "text/html"
                             ctx.Response.ContentLength64 = body.Length
                             If ctx.Request.HttpMethod <> "HEAD" Then ctx.Response.OutputStream.Write(body, 0, body.Length)
