@@ -998,7 +998,8 @@ Public Module i68Utilities
     ''' "Internazionale" with 8 gives "Interna.". A maxlenght below 1 makes Left throw. With several
     ''' words, words are kept in order until the running length, counting one space per word,
     ''' reaches maxlenght. When the text is 4 or more characters over, the first two-letter word is
-    ''' dropped, and the word at index wordslenght may be cut by the overflow and ended with ".".
+    ''' dropped, and the longest word read (the later of equal ones) may be cut by the overflow and
+    ''' ended with ".".
     ''' </summary>
     Public Function GetShorted(ByVal str As String, ByVal maxlenght As Integer) As String
         Dim removelettercount, lettercount, wordslenght, wordscount, i, skipspaces As Integer
@@ -1014,7 +1015,7 @@ Public Module i68Utilities
         If words.Count > 1 Then
             For Each singleword In words
                 singleword = Trim(singleword)
-                If Len(singleword) >= Len(wordslenght) Then wordslenght = i
+                If Len(singleword) >= Len(words(wordslenght)) Then wordslenght = i
                 If Len(singleword) = 2 And mustremoveletter = True Then
                     mustremoveletter = False
                     wordscount = i

@@ -216,6 +216,7 @@ Public Class HelperTests
     Public Sub E26_StringsAreShortenedSplitAndSlashed()
         Assert.Equal("Interna.", GetShorted("Internazionale", 8))
         Assert.Equal("Real Madrid", GetShorted("Real Madrid", 20))
+        Assert.Equal("Internazi. Clube", GetShorted("Internazionale Clube Milano", 16))
         Assert.Equal({1, 25, 3}, FindNumbers("v1.25b-3"))
         Assert.Equal({0}, FindNumbers("none"))
         Assert.Null(FindNumbers(Nothing))
