@@ -493,7 +493,7 @@ Public Module i68Utilities
             ' other flag are cleared, and System is set.
             File.SetAttributes(FileName, IO.FileAttributes.System)
         Catch ex As Exception
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
             Return False
         End Try
         Return True
@@ -520,7 +520,7 @@ Public Module i68Utilities
         Next
         For Each Dir As IO.DirectoryInfo In dirs
             Try
-                RemoveReadOnlyAttribute(Dir.FullName)
+                If Not RemoveReadOnlyAttribute(Dir.FullName) Then Return False
             Catch ex As Exception
                 Return False
             End Try
@@ -547,7 +547,7 @@ Public Module i68Utilities
         Next
         For Each Dir As IO.DirectoryInfo In dirs
             Try
-                RemoveSystemAttribute(Dir.FullName)
+                If Not RemoveSystemAttribute(Dir.FullName) Then Return False
             Catch ex As Exception
                 Return False
             End Try
@@ -753,20 +753,22 @@ Public Module i68Utilities
         Dim res As New Dictionary(Of String, String)
         Dim SpecialFolderList As New ArrayList
 
-        SpecialFolderList.AddRange(New String() {Environment.SpecialFolder.Personal.ToString(),
-                                                 Environment.SpecialFolder.Recent.ToString(),
-                                                 Environment.SpecialFolder.Favorites.ToString(),
+        SpecialFolderList.AddRange(New String() {Environment.GetFolderPath(Environment.SpecialFolder.Personal),
+                                                 Environment.GetFolderPath(Environment.SpecialFolder.Recent),
+                                                 Environment.GetFolderPath(Environment.SpecialFolder.Favorites),
                                                  My.Computer.FileSystem.SpecialDirectories.Desktop.ToString(),
                                                  My.Computer.FileSystem.SpecialDirectories.MyDocuments})
 
         For Each str As String In SpecialFolderList
+            ' GetFolderPath gives "" for a folder this system does not have.
+            If str = "" Then Continue For
             Dim dInfo As New DirectoryInfo(str)
             Try
                 For Each fi As FileInfo In dInfo.EnumerateFiles
                     Try
-                        If fi.Name = filename Then
-                            ' Keys are file names and every hit has the name filename, so a second
-                            ' hit throws ArgumentException, which no handler here catches.
+                        If fi.Name = filename AndAlso Not res.ContainsKey(fi.Name) Then
+                            ' Keys are file names and every hit has the name filename, so only
+                            ' the first hit is kept.
                             res.Add(fi.Name, fi.DirectoryName)
                         End If
                     Catch ex As UnauthorizedAccessException
@@ -789,9 +791,9 @@ Public Module i68Utilities
                     Try
                         For Each fi As FileInfo In dInfo.EnumerateFiles
                             Try
-                                If fi.Name = filename Then
-                                    ' Keyed by file name, so a second hit with the same name
-                                    ' throws ArgumentException out of the method.
+                                If fi.Name = filename AndAlso Not res.ContainsKey(fi.Name) Then
+                                    ' Keyed by file name, so only the first hit with the name is
+                                    ' kept.
                                     res.Add(fi.Name, fi.DirectoryName)
                                 End If
                             Catch ex As UnauthorizedAccessException
@@ -804,7 +806,7 @@ Public Module i68Utilities
                                 ' case-sensitive name.
                                 For Each sfi As FileInfo In di.EnumerateFiles("*", IO.SearchOption.AllDirectories)
                                     Try
-                                        If sfi.Name = filename Then
+                                        If sfi.Name = filename AndAlso Not res.ContainsKey(sfi.Name) Then
                                             res.Add(sfi.Name, sfi.DirectoryName)
                                         End If
                                     Catch ex As UnauthorizedAccessException
@@ -978,12 +980,12 @@ Public Module i68Utilities
             ' Any network or read error returns Nothing rather than partial text.
             Return Nothing
         End Try
-        str = Regex.Replace(str, "<!(.|\s)*?>", "")
-        ' This pattern is case-sensitive, so only lowercase tag names match.
-        str = Regex.Replace(str, "</?[a-z][a-z0-9]*[^<>]*>", "")
-        str = Regex.Replace(str, "<!--(.|\s)*?-->", "")
+        ' Script and style blocks go first, with their bodies, before the tags are stripped.
         str = Regex.Replace(str, "<script.*?</script>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
         str = Regex.Replace(str, "<style.*?</style>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+        str = Regex.Replace(str, "<!(.|\s)*?>", "")
+        str = Regex.Replace(str, "</?[a-z][a-z0-9]*[^<>]*>", "", RegexOptions.IgnoreCase)
+        str = Regex.Replace(str, "<!--(.|\s)*?-->", "")
         Return str
     End Function
 
@@ -996,7 +998,8 @@ Public Module i68Utilities
     ''' "Internazionale" with 8 gives "Interna.". A maxlenght below 1 makes Left throw. With several
     ''' words, words are kept in order until the running length, counting one space per word,
     ''' reaches maxlenght. When the text is 4 or more characters over, the first two-letter word is
-    ''' dropped, and the word at index wordslenght may be cut by the overflow and ended with ".".
+    ''' dropped, and the longest word read (the later of equal ones) may be cut by the overflow and
+    ''' ended with ".".
     ''' </summary>
     Public Function GetShorted(ByVal str As String, ByVal maxlenght As Integer) As String
         Dim removelettercount, lettercount, wordslenght, wordscount, i, skipspaces As Integer
@@ -1012,7 +1015,7 @@ Public Module i68Utilities
         If words.Count > 1 Then
             For Each singleword In words
                 singleword = Trim(singleword)
-                If Len(singleword) >= Len(wordslenght) Then wordslenght = i
+                If Len(singleword) >= Len(words(wordslenght)) Then wordslenght = i
                 If Len(singleword) = 2 And mustremoveletter = True Then
                     mustremoveletter = False
                     wordscount = i

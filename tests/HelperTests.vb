@@ -36,6 +36,8 @@ Public Class HelperTests
             Assert.True(ini.KeyReadError)
             ini.ClearError()
             Assert.False(ini.KeyReadError)
+            File.WriteAllText(ini.FileName, "[S]" & vbLf & "NotWaiting=No" & vbLf & "  Waiting=Pronto" & vbLf)
+            Assert.Equal("Pronto", ini.ReadUTF8Key("Waiting"))
         Finally
             File.Delete(ini.FileName)
         End Try
@@ -132,6 +134,13 @@ Public Class HelperTests
         File.WriteAllText(file1, "x")
         File.SetAttributes(file1, FileAttributes.ReadOnly)
         Assert.True(IsReadOnly(file1))
+        ' An immutable file in the subfolder can't change: the walk reports it.
+        Process.Start("chattr", "+i " & file1).WaitForExit()
+        Try
+            Assert.False(RemoveReadOnlyAttribute(folder))
+        Finally
+            Process.Start("chattr", "-i " & file1).WaitForExit()
+        End Try
         Assert.True(RemoveReadOnlyAttribute(folder))
         Assert.False(IsReadOnly(file1))
         Assert.True(SetHiddenAttribute(file1))
@@ -179,7 +188,7 @@ Public Class HelperTests
                     While server.IsListening
                         Dim ctx = server.GetContext()
                         If ctx.Request.Url.AbsolutePath = "/page" Then
-                            Dim body = System.Text.Encoding.UTF8.GetBytes("<html><body><p>Serie A</p><!-- note --></body></html>")
+                            Dim body = System.Text.Encoding.UTF8.GetBytes("<html><head><style>p {}</style><script>go()</script></head><body><P>Serie A</P><!-- note --></body></html>")
                             ctx.Response.ContentType = "text/html"
                             ctx.Response.ContentLength64 = body.Length
                             If ctx.Request.HttpMethod <> "HEAD" Then ctx.Response.OutputStream.Write(body, 0, body.Length)
@@ -207,6 +216,7 @@ Public Class HelperTests
     Public Sub E26_StringsAreShortenedSplitAndSlashed()
         Assert.Equal("Interna.", GetShorted("Internazionale", 8))
         Assert.Equal("Real Madrid", GetShorted("Real Madrid", 20))
+        Assert.Equal("Internazi. Clube", GetShorted("Internazionale Clube Milano", 16))
         Assert.Equal({1, 25, 3}, FindNumbers("v1.25b-3"))
         Assert.Equal({0}, FindNumbers("none"))
         Assert.Null(FindNumbers(Nothing))
