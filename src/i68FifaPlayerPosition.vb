@@ -210,12 +210,15 @@ Public Class i68FifaPlayerPosition
                 Case 22
                     Acronym = "LF"
                     Description = "Left Forward"    'goes to Left Forward
-                Case 24
+                Case 23
                     Acronym = "RWF"
                     Description = "Right Wing Forward"
-                Case 25
+                Case 24
                     Acronym = "RS"
                     Description = "Right Striker"    'goes to Center Forward
+                Case 25
+                    Acronym = "ST"
+                    Description = "Striker"    'goes to Center Forward
                 Case 26
                     Acronym = "LS"
                     Description = "Left Striker"    'goes to Center Forward
@@ -327,8 +330,8 @@ Public Class i68FifaPlayerPosition
             Case 19 'CAS
                 NearestPosition1 = 18
                 NearestPosition2 = 15
-                NearestPosition3 = 24
-                NearestPosition4 = 23
+                NearestPosition3 = 27
+                NearestPosition4 = 22
             Case 20 'ATD
                 NearestPosition1 = 23
                 NearestPosition2 = 21
@@ -399,7 +402,7 @@ Public Class i68FifaPlayerPosition
         ' English and Italian abbreviations share this one table, so a code in either language
         ' resolves whatever CurrentLanguage is set to.
         Select Case pos.ToUpper
-            Case "GK"
+            Case "GK", "POR"
                 ID = 0
             Case "SW", "LIB"
                 ID = 1
@@ -407,31 +410,31 @@ Public Class i68FifaPlayerPosition
                 ID = 2
             Case "RB", "TD"
                 ID = 3
-            Case "RCB", "DCD", "DD"
+            Case "RCB", "DCD", "DD", "CD"
                 ID = 4
             Case "CB", "DC"
                 ID = 5
-            Case "LCB", "DCS", "DS"
+            Case "LCB", "DCS", "DS", "CS"
                 ID = 6
             Case "LB", "TS"
                 ID = 7
             Case "LWB", "ASA"
                 ID = 8
-            Case "RCDM", "CDD"
+            Case "RCDM", "RDM", "CDD", "MD"
                 ID = 9
             Case "CDM", "CDC"
                 ID = 10
-            Case "LCDM", "CDS"
+            Case "LCDM", "LDM", "CDS", "MS"
                 ID = 11
-            Case "RWM", "ED"
+            Case "RWM", "RM", "ED"
                 ID = 12
-            Case "RM", "CCD"
+            Case "RCM", "CCD"
                 ID = 13
             Case "CM", "CC"
                 ID = 14
-            Case "LM", "CCS"
+            Case "LCM", "CCS"
                 ID = 15
-            Case "LWM", "ES"
+            Case "LWM", "LM", "ES"
                 ID = 16
             Case "RCAM", "RAM", "COD", "CAD"
                 ID = 17

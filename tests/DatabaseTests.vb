@@ -166,6 +166,13 @@ Public Class DatabaseTests
         Dim position As New i68FifaPlayerPosition
         Assert.True(position.Search("cdm")) : Assert.Equal(10, position.ID)
         Assert.True(position.Search("12")) : Assert.Equal(12, position.ID)
+        For id As Integer = 0 To 29 ' each code GetData shows reads back to its ID
+            position.ID = id : position.GetData()
+            Assert.True(position.Search(position.Acronym)) : Assert.Equal(id, position.ID)
+        Next
+        Assert.Equal({0, 4, 6, 9, 11}, {"POR", "CD", "CS", "MD", "MS"}.Select(Function(c) If(position.Search(c), position.ID, -2)))
+        position.ID = 19 : position.GetData() ' mirrors ID 17's 18, 13, 23, 20
+        Assert.Equal({18, 15, 27, 22}, {position.NearestPosition1, position.NearestPosition2, position.NearestPosition3, position.NearestPosition4})
         Dim kit As New i68FifaKit
         Assert.True(kit.Search("3")) : Assert.Equal(3, kit.ID)
         Assert.True(kit.Search("104", "0", "0")) : Assert.Equal(6, kit.ID)
