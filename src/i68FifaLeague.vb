@@ -23,11 +23,11 @@ Public Class i68FifaLeague
         Dim dv As New DataView(fifatable.DataTable)
         dv.Sort = "stringid"
         dv.RowStateFilter = DataViewRowState.CurrentRows
-        ' The key is built from the numeric part of the input. For example, "5" looks up
-        ' "LeagueName_Abbr15_5".
+        ' The key is built from the number. For example, "5" looks up "LeagueName_Abbr15_5". Text
+        ' that is not a number goes on to the name search.
         dv.RowFilter = "stringid='LeagueName_Abbr15_" & CInt(Val(id)) & "'"
 
-        If dv.Count = 0 Then
+        If dv.Count = 0 OrElse Not IsNumeric(id) Then
             Return False
         End If
 

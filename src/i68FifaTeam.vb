@@ -389,11 +389,11 @@ Public Class i68FifaTeam
         Dim dv As New DataView(teamtable.DataTable)
         dv.Sort = "teamid"
         dv.RowStateFilter = DataViewRowState.CurrentRows
-        ' Val reads only a leading number ("241 Bayern" gives 241), and text without one gives 0,
-        ' so the lookup is then for teamid 0.
+        ' Only a numeric search string counts as an ID, so a name with a leading number, such as
+        ' "1. FC Köln", goes on to the name searches.
         dv.RowFilter = "teamid=" & CInt(Val(id))
 
-        If dv.Count = 0 Then
+        If dv.Count = 0 OrElse Not IsNumeric(id) Then
             Return False
         Else
             Me.ID = dv(0).Item("teamid")

@@ -13,9 +13,9 @@ Public Class i68FifaTournament
 
         DV.Sort = "stringid"
         DV.RowStateFilter = DataViewRowState.CurrentRows
-        ' Val reads only the leading number, so "12abc" looks up TrophyName_Abbr15_12.
+        ' Only a numeric text counts as an id; any other text goes on to the name search.
         DV.RowFilter = "stringid='TrophyName_Abbr15_" & CInt(Val(idText)) & "'"
-        If DV.Count = 0 Then
+        If DV.Count = 0 OrElse Not IsNumeric(idText) Then
             Return False
         Else
             ID = idText

@@ -186,6 +186,14 @@ Public Class DatabaseTests
         Dim tournament As New i68FifaTournament
         Assert.True(tournament.Search("41")) : Assert.Equal("Nordpokal", tournament.LocalDBName)
         Assert.True(tournament.Search("Coppa")) : Assert.Equal(40, tournament.ID)
+        ' A name that starts with a number, or with entry 0 present, is still looked up as a name.
+        Dim teams As FifaLibrary.Table = i68FifaManager.MainDatabase.GetTable("teams"), dt As DataTable = teams.ConvertToDataTable()
+        dt.Rows.Add(1, "Sportfreunde Riva", 0, 0, 0) : dt.Rows.Add(105, "1. FC Borgo", 0, 0, 0) : teams.ConvertFromDataTable(dt)
+        Dim strings As FifaLibrary.Table = i68FifaManager.LocalDatabase.GetTable("LanguageStrings") : dt = strings.ConvertToDataTable()
+        dt.Rows.Add(0, "LeagueName_Abbr15_0", "Free") : dt.Rows.Add(0, "TrophyName_Abbr15_0", "Friendly") : strings.ConvertFromDataTable(dt)
+        Assert.True(team.Search("1. FC Borgo")) : Assert.Equal(105, team.ID)
+        Assert.True(league.Search("Azzurra")) : Assert.Equal(31, league.ID)
+        Assert.True(tournament.Search("Nordpokal")) : Assert.Equal(41, tournament.ID)
     End Sub
 
     <Fact>
