@@ -16,6 +16,7 @@ Public Class i68FifaName
         Dim expression As String
         expression = "name='" & Replace(name, "'", "''") & "'"
         Dim foundRows() As DataRow
+        fifatable.DataTable.CaseSensitive = True
         foundRows = fifatable.DataTable.Select(expression)
 
         Dim list As New List(Of Integer)
@@ -37,7 +38,9 @@ Public Class i68FifaName
         dv.Sort = "nameid"
         dv.RowStateFilter = DataViewRowState.CurrentRows
 
-        dv.RowFilter = "nameid=" & CInt(Val(id))
+        Dim nameid As Integer
+        If Not Integer.TryParse(id, nameid) Then Return False
+        dv.RowFilter = "nameid=" & nameid
 
         If dv.Count = 0 Then
             Return False

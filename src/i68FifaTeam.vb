@@ -297,7 +297,7 @@ Public Class i68FifaTeam
                     If namarr(i) = "Bluew." Then namarr(i) = "Bluewings"
                     ' The words matched in this branch and the one below are left out of the
                     ' result: "Città" before "… Palermo", "Club" before "Unión", "Delfino" before
-                    ' "Pescara", and "Milano".
+                    ' "Pescara", "L.P." after "Estudiantes", and "Milano".
                     If namarr(i) = "Città" AndAlso namarr(i + 2) = "Palermo" Then
                         'Keine Logik, nur für spezielle Fälle
                     ElseIf namarr(i) = "Club" AndAlso namarr(i + 1) = "Unión" Then
@@ -311,7 +311,7 @@ Public Class i68FifaTeam
                         If namarr(i) = "Independ." Then namarr(i) = "Independente"
                         If namarr(i) = "Jagiellon." Then namarr(i) = "Jagiellonia"
 
-                        If namarr(i) = "L.P." And namarr(i) = "Estudiantes" Then
+                        If namarr(i) = "L.P." AndAlso i > 0 AndAlso namarr(i - 1) = "Estudiantes" Then
                             'Keine Logik, nur für spezielle Fälle
                         ElseIf namarr(i) = "Milano" Then
                             'Keine Logig, nur für spezielle Fälle
