@@ -177,6 +177,13 @@ Public Class DatabaseTests
         Dim position As New i68FifaPlayerPosition
         Assert.True(position.Search("cdm")) : Assert.Equal(10, position.ID)
         Assert.True(position.Search("12")) : Assert.Equal(12, position.ID)
+        For id As Integer = 0 To 29 ' each code GetData shows reads back to its ID
+            position.ID = id : position.GetData()
+            Assert.True(position.Search(position.Acronym)) : Assert.Equal(id, position.ID)
+        Next
+        Assert.Equal({0, 4, 6, 9, 11}, {"POR", "CD", "CS", "MD", "MS"}.Select(Function(c) If(position.Search(c), position.ID, -2)))
+        position.ID = 19 : position.GetData() ' mirrors ID 17's 18, 13, 23, 20
+        Assert.Equal({18, 15, 27, 22}, {position.NearestPosition1, position.NearestPosition2, position.NearestPosition3, position.NearestPosition4})
         Dim kit As New i68FifaKit
         Assert.True(kit.Search("3")) : Assert.Equal(3, kit.ID)
         Assert.True(kit.Search("104", "0", "0")) : Assert.Equal(6, kit.ID)
@@ -190,6 +197,14 @@ Public Class DatabaseTests
         Dim tournament As New i68FifaTournament
         Assert.True(tournament.Search("41")) : Assert.Equal("Nordpokal", tournament.LocalDBName)
         Assert.True(tournament.Search("Coppa")) : Assert.Equal(40, tournament.ID)
+        ' A name that starts with a number, or with entry 0 present, is still looked up as a name.
+        Dim teams As FifaLibrary.Table = i68FifaManager.MainDatabase.GetTable("teams"), dt As DataTable = teams.ConvertToDataTable()
+        dt.Rows.Add(1, "Sportfreunde Riva", 0, 0, 0) : dt.Rows.Add(105, "1. FC Borgo", 0, 0, 0) : teams.ConvertFromDataTable(dt)
+        Dim strings As FifaLibrary.Table = i68FifaManager.LocalDatabase.GetTable("LanguageStrings") : dt = strings.ConvertToDataTable()
+        dt.Rows.Add(0, "LeagueName_Abbr15_0", "Free") : dt.Rows.Add(0, "TrophyName_Abbr15_0", "Friendly") : strings.ConvertFromDataTable(dt)
+        Assert.True(team.Search("1. FC Borgo")) : Assert.Equal(105, team.ID)
+        Assert.True(league.Search("Azzurra")) : Assert.Equal(31, league.ID)
+        Assert.True(tournament.Search("Nordpokal")) : Assert.Equal(41, tournament.ID)
     End Sub
 
     <Fact>
