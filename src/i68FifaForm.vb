@@ -351,10 +351,11 @@ Public Class i68FifaForm
                 Else
                     ' Finished work in any state other than Opening, Waiting or Closing shows its
                     ' result label for about 0.7 s. Assigning Waiting then raises this event
-                    ' again, which restores the ready text, the default cursor and CanExitApp.
+                    ' again, which restores the ready text, the default cursor and CanExitApp,
+                    ' unless work started during the pause is still in progress.
                     lblStatus.DisableFlashing()
                     WaitforLabelsShowing()
-                    AppStatus = AppStates.Waiting
+                    If WorkStatus <> WorkStates.Progressing Then AppStatus = AppStates.Waiting
                 End If
         End Select
     End Sub

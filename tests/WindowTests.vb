@@ -81,6 +81,17 @@ Public Class WindowTests
                 Thread.Sleep(400)
                 Assert.True(tool.Status.Visible)
 
+                ' Work started during a result's pause keeps its busy state after the pause.
+                Ui(Sub() tool.Start(i68FifaForm.AppStates.Working))
+                Ui(Sub()
+                       tool.BeginInvoke(Sub() tool.Start(i68FifaForm.AppStates.Loading))
+                       tool.Finish(i68FifaForm.WorkStates.Completed)
+                   End Sub)
+                Assert.False(tool.CanExitApp)
+                Assert.Equal(Cursors.WaitCursor, tool.Cursor)
+                Ui(Sub() tool.Finish(i68FifaForm.WorkStates.Completed))
+                Assert.True(tool.CanExitApp)
+
                 i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita
                 Assert.Equal({CObj(i68FifaForm.AppLanguages.Ita)}, languages)
 
