@@ -239,10 +239,10 @@ Public Class i68Navigator
             If Me.NavigationOrder = NavigationOrders.Crescent Then
                 ConvertObjectsValuetoButtons = Me.CurrentObject - Me.LowerObjectOffset
             Else
-                ' In Decrescent order, any object up to ButtonsCount maps to dot 5. Otherwise the
+                ' In Decrescent order, an object before the window maps to dot 5. Otherwise the
                 ' formula below applies: with ButtonsCount 5, offset 3 and CurrentObject 6, it
                 ' gives 5 - 3 + 1 = 3.
-                If Me.CurrentObject <= Me.ButtonsCount Then
+                If Me.CurrentObject <= Me.LowerObjectOffset Then
                     ConvertObjectsValuetoButtons = 5
                 Else
                     ConvertObjectsValuetoButtons = Me.ButtonsCount - (CurrentObject - Me.LowerObjectOffset) + 1
@@ -334,13 +334,13 @@ Public Class i68Navigator
     ''' </summary>
     Public Sub RandomClick()
         Randomize()
-        Dim buttonsmax As Integer = 5
+        Dim buttonsmax As Integer = Me.ButtonsCount
         Dim maxoffset As Integer = Me.ObjectsCount - buttonsmax
         ' Rnd returns a value in [0, 1), so the offset falls in 1..maxoffset. With ObjectsCount
-        ' 12, maxoffset is 7 and CInt(6 * r) + 1 gives 1 to 7. The range holds only when
-        ' ObjectsCount is 6 or more.
-        Me.LowerObjectOffset = CInt((maxoffset - 1) * Rnd()) + 1
-        ' CInt(4 * r) + 1 gives a dot from 1 to 5.
+        ' 12, maxoffset is 7 and CInt(6 * r) + 1 gives 1 to 7. With five objects or fewer,
+        ' maxoffset is 0 and so is the offset.
+        Me.LowerObjectOffset = Math.Min(maxoffset, CInt((maxoffset - 1) * Rnd()) + 1)
+        ' CInt(4 * r) + 1 gives a dot from 1 to 5 when all five dots show.
         Dim num As Integer = CInt((buttonsmax - 1) * Rnd()) + 1
         'Nel caso in cui CurrentObject prende le connotazioni dei bottoni quindi è inverso
         If Me.NavigationOrder = NavigationOrders.Crescent Then
@@ -348,9 +348,9 @@ Public Class i68Navigator
             ' the checked dot from the offset and then raises CurrentObjectChanged.
             Me.CurrentObject = num + Me.LowerObjectOffset
         Else
-            ' In Decrescent order dots count down. With offset 2 and num 2, this gives object 2 +
-            ' 5 - 2 + 1 = 6.
-            Me.CurrentObject = Me.LowerObjectOffset + 5 - num + 1
+            ' In Decrescent order dots count down. With offset 2, five dots and num 2, this gives
+            ' object 2 + 5 - 2 + 1 = 6.
+            Me.CurrentObject = Me.LowerObjectOffset + buttonsmax - num + 1
         End If
     End Sub
 
@@ -543,9 +543,9 @@ Public Class i68Navigator
                 '          l-------r                 |.         p         u
                 If p = 0 Then
                     ' Stepping below object 1 wraps to the last object, and the window moves to
-                    ' the last five.
+                    ' the last ButtonsCount objects.
                     p = Me.ObjectsCount
-                    Me.LowerObjectOffset = Me.ObjectsCount - 5
+                    Me.LowerObjectOffset = Me.ObjectsCount - Me.ButtonsCount
                 End If
                 ' The step left the window on its left side, so the window slides one object left
                 ' to keep p visible.
@@ -685,8 +685,9 @@ Public Class i68Navigator
             If Me.NavigationOrder = NavigationOrders.Crescent Then
                 Me.CurrentObject = n + Me.LowerObjectOffset
             Else
-                ' Same reversed mapping as RandomClick: with offset 0, dot 2 selects object 4.
-                Me.CurrentObject = Me.LowerObjectOffset + 5 - n + 1
+                ' Same reversed mapping as RandomClick: with offset 0 and five dots, dot 2
+                ' selects object 4.
+                Me.CurrentObject = Me.LowerObjectOffset + Me.ButtonsCount - n + 1
             End If
         End If
     End Sub

@@ -263,12 +263,29 @@ Public Class ControlTests
             Assert.Equal(3, changes)
             Click(nav.editButton)
             Assert.Equal(1, edits)
+            ' Decrescent, the three dots stand for objects 3, 2 and 1; a random pick stays among them.
+            Ui(Sub() nav.NavigationOrder = i68Navigator.NavigationOrders.Decrescent)
+            Click(nav.objectButton1)
+            Assert.Equal(3, nav.CurrentObject)
+            Assert.True(nav.objectButton1.Checked)
+            Dim picks = Ui(Function() Enumerable.Range(1, 20).Select(Function(i)
+                                                                         nav.RandomClick()
+                                                                         Return nav.CurrentObject
+                                                                     End Function).ToList())
+            Assert.All(picks, Sub(p) Assert.InRange(p, CByte(1), CByte(3)))
             Click(all.allButton)
             Assert.True(all.IsShowAllEnabled)
             Assert.Equal("All", all.allButton.Text)
             Click(all.leftarrowButton)
             MoveTo(f, 350, 250)
             Click(all.objectButton1)
+            Assert.Equal(3, all.CurrentObject)
+            ' Show-all stays on when the objects drop to three: left of object 1 is object 3.
+            Ui(Sub()
+                   all.ObjectsCount = 3
+                   all.CurrentObject = 1
+               End Sub)
+            Click(all.leftarrowButton)
             Assert.Equal(3, all.CurrentObject)
         End Sub)
     End Sub
