@@ -68,10 +68,8 @@ Public Class i68Panel
     Private Sub SetDefaultControlStyles()
         ' These paint styles reduce flicker during the frequent repaints caused by hover and
         ' animation.
-        ' Mono double-buffers on these styles alone and its buffer covers what is drawn through
-        ' Graphics.FromHwnd, so they are left off there.
-        SetStyle(ControlStyles.DoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
-        SetStyle(ControlStyles.OptimizedDoubleBuffer, Type.GetType("Mono.Runtime") Is Nothing)
+        SetStyle(ControlStyles.DoubleBuffer, True)
+        SetStyle(ControlStyles.OptimizedDoubleBuffer, True)
         SetStyle(ControlStyles.AllPaintingInWmPaint, True)
         SetStyle(ControlStyles.ResizeRedraw, True)
         SetStyle(ControlStyles.UserPaint, True)
@@ -105,7 +103,7 @@ Public Class i68Panel
         End If
         ResumeLayout(False)
     End Sub
-    Protected Sub DrawBorder()
+    Protected Sub DrawBorder(ByVal g As Graphics)
         Dim rect As Rectangle = ClientRectangle
         ' A zero width or height is raised to 1, so the border rectangle is never empty.
         If ClientRectangle.Width = 0 Then
@@ -114,10 +112,8 @@ Public Class i68Panel
         If ClientRectangle.Height = 0 Then
             rect.Height += 1
         End If
-        ' Reading Handle creates the window handle if needed. The border is drawn with its own
-        ' Graphics for the window, not the one passed to OnPaintBackground.
-        Dim dc As IntPtr = Handle
-        Dim g As Graphics = Graphics.FromHwnd(dc)
+        ' The border is drawn with the Graphics passed to OnPaintBackground, so a double-buffered
+        ' paint keeps it.
         Dim paintEvent As PaintEventArgs = New PaintEventArgs(g, rect)
         Select Case BorderStyle
             Case BorderStyles.None
@@ -163,8 +159,6 @@ Public Class i68Panel
                      DarkColor, CInt(BorderSize), ButtonBorderStyle.Solid,
                      DarkColor, CInt(BorderSize), ButtonBorderStyle.Solid)
         End Select
-        ' This Graphics was created here by FromHwnd, so it is disposed here.
-        g.Dispose()
         paintEvent.Dispose()
     End Sub
     ''' <summary>
@@ -359,7 +353,7 @@ Public Class i68Panel
         ' sits on top.
         MyBase.OnPaintBackground(e)
         If BorderStyle <> BorderStyles.None Then
-            DrawBorder()
+            DrawBorder(e.Graphics)
         End If
     End Sub
     Protected Overrides Sub OnPreviewKeyDown(ByVal e As PreviewKeyDownEventArgs)
