@@ -25,7 +25,7 @@ Public Class i68Navigator
     Private _BorderColor As Color
     Private _BorderSize As Single
     Private _BorderStyle As ButtonBorderStyle
-    Private _HoverBackColor As Color
+    Private _HoverBackColor As Color = SystemColors.WindowFrame
     Private _HoverForeColor As Color
     Private _Image As Image
     Private _IsFocusActive As Boolean

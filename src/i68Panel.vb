@@ -53,7 +53,7 @@ Public Class i68Panel
     Private _BorderColor As Color
     Private _BorderSize As Single
     Private _BorderStyle As ButtonBorderStyle
-    Private _HoverBackColor As Color
+    Private _HoverBackColor As Color = SystemColors.WindowFrame
     Private _Image As Image
     Private _IsFocusActive As Boolean
     Private _IsMouseActive As Boolean
