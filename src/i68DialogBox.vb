@@ -81,6 +81,7 @@ Public Class i68DialogBox
         g.FillPath(MyBrush, Mypath)
   
         MyBrush.Dispose()
+        Mypath.Dispose()
     End Sub
 
     Private Sub DrawBorder(ByVal g As Graphics, ByVal rectangle As Rectangle)

@@ -158,6 +158,7 @@ Public Class i68MessageBox
         g.FillPath(brush, path)
 
         brush.Dispose()
+        path.Dispose()
     End Sub
 
     Private Sub DrawBorder(ByVal g As Graphics, ByVal rectangle As Rectangle)

@@ -258,6 +258,7 @@ Public Class i68ShowviewBox
 		path.AddRectangle(rectangle)
 		g.FillPath(brush, path)
 		brush.Dispose()
+		path.Dispose()
 	End Sub
 
 	Private Sub DrawBorder(g As Graphics, rectangle As Rectangle)
