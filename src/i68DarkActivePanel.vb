@@ -73,8 +73,10 @@ Public Class i68DarkActivePanel : Inherits i68Panel
         MyBase.OnLayout(levent)
         Dim childControl As Control
 
-        ' This runs on every layout pass and attaches OnChildGotFocus to each child's MouseEnter.
+        ' This runs on every layout pass and attaches OnChildGotFocus to each child's MouseEnter,
+        ' once: the handler of an earlier pass is removed first.
         For Each childControl In Me.Controls
+            RemoveHandler childControl.MouseEnter, New EventHandler(AddressOf OnChildGotFocus)
             AddHandler childControl.MouseEnter, New EventHandler(AddressOf OnChildGotFocus) 'RESET `ANIMATIONALLOWED
         Next childControl
     End Sub
@@ -198,7 +200,7 @@ Public Class i68DarkActivePanel : Inherits i68Panel
     End Property
     <Category("Appearance")> _
     <Description("The text associated to the second option of the button.")> _
-    <DefaultValue(GetType(String), "First Option Active")> _
+    <DefaultValue(GetType(String), "Second Option Active")> _
     Public Property TextSecondOption() As String
         Get
             Return optionbutton.TextSecondOption
