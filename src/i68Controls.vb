@@ -26,6 +26,7 @@ Public Class i68Label
     Private myDrawingBackColor As Color = Color.Transparent
     Private myDrawingShadowColor As Color
     Private isFlashingEnabled As Boolean
+    Private myThread As Threading.Thread
 #End Region
 
 
@@ -53,6 +54,11 @@ Public Class i68Label
     Protected Overrides Sub OnForeColorChanged(e As EventArgs)
         SetDrawingColor()
         Invalidate()
+    End Sub
+    Protected Overrides Sub OnEnabledChanged(e As EventArgs)
+        MyBase.OnEnabledChanged(e)
+        ' Enabling again brings back the normal colours that OnPaint replaced with gray.
+        SetDrawingColor()
     End Sub
     Protected Overrides Sub OnMouseClick(e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseClick(e)
@@ -85,8 +91,8 @@ Public Class i68Label
             End If
             myDrawingShadowColor = ShadowColor
         Else
-            ' These overwrite the drawing colours, and the normal colours return only when
-            ' SetDrawingColor runs again.
+            ' These overwrite the drawing colours, and the normal colours return when
+            ' SetDrawingColor runs again, as it does on enabling.
             myDrawingColor = Color.LightGray
             myDrawingShadowColor = Color.DarkGray
         End If
@@ -99,7 +105,8 @@ Public Class i68Label
             ' With ShadowOffsets (3,3), offset is 3, each pass moves the rectangle by (1,1),
             ' and the alpha runs 67, 33, 0, so the layer nearest the text is the darkest and
             ' the last one cannot be seen.
-            Recta.Offset(offset / ShadowOffsets.X, offset / ShadowOffsets.Y)
+            ' A zero offset leaves the shadow unmoved along its axis.
+            Recta.Offset(If(ShadowOffsets.X = 0, 0, offset / ShadowOffsets.X), If(ShadowOffsets.Y = 0, 0, offset / ShadowOffsets.Y))
             pevent.Graphics.DrawString(Text, Font, New SolidBrush(Color.FromArgb(100 - 100 * i / offset, myDrawingShadowColor)), Recta, TextAlignFormat)
         Next
 
@@ -140,23 +147,29 @@ Public Class i68Label
         ' This guard keeps a second flashing thread from starting while the flag is set.
         If Not isFlashingEnabled Then
             isFlashingEnabled = True
-            Dim myThread As New Threading.Thread(AddressOf MakeFlashing)
+            myThread = New Threading.Thread(AddressOf MakeFlashing)
             ' A background thread does not keep the process alive on exit.
             myThread.IsBackground = True
             myThread.Start()
         End If
     End Sub
     Private Sub MakeFlashing()
-        ' After DisableFlashing the loop stops on its next pass, up to FlashingInterval later.
-        Do While isFlashingEnabled
-            Visible = Not Visible
-            Refresh()
+        ' After DisableFlashing the loop stops on its next pass, up to FlashingInterval later, and
+        ' also once EnableFlashing has started a newer thread. The label is shown and hidden on its
+        ' own thread, through Invoke, once its window exists.
+        Do While isFlashingEnabled AndAlso myThread Is Threading.Thread.CurrentThread
+            If IsHandleCreated Then Invoke(New MethodInvoker(Sub()
+                                                                 Visible = Not Visible
+                                                                 Refresh()
+                                                             End Sub))
             Threading.Thread.Sleep(FlashingInterval)
         Loop
         ' This leaves the label shown, whatever state the last toggle left it in.
-        If Not Visible Then
-            Visible = True
-            Refresh()
+        If Not Visible AndAlso IsHandleCreated Then
+            Invoke(New MethodInvoker(Sub()
+                                         Visible = True
+                                         Refresh()
+                                     End Sub))
         End If
     End Sub
     Public Sub Resize()
@@ -217,7 +230,7 @@ Public Class i68Label
                 myDrawingBackColor = CheckedBackcolor
             Else
                 myDrawingColor = ForeColor
-                myDrawingBackColor = CheckedBackcolor
+                myDrawingBackColor = BackColor
             End If
         Else
             myDrawingColor = ForeColor

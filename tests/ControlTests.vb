@@ -137,9 +137,11 @@ Public Class ControlTests
     <Fact>
     Public Sub LabelDrawsShadowChecksAndFlashes()
         Dim lbl As New i68Label With {.Location = New Point(10, 10), .Size = New Size(250, 50), .Text = "WWWW", .ForeColor = Color.Red,
-            .ShadowColor = Color.Blue, .IsCheckable = True, .CheckedForeColor = Color.Lime, .TextAlign = ContentAlignment.MiddleCenter}
-        Dim changes = 0
+            .ShadowColor = Color.Blue, .ShadowOffsets = New Point(3, 0), .CheckedBackcolor = Color.Cyan, .IsCheckable = True,
+            .CheckedForeColor = Color.Lime, .TextAlign = ContentAlignment.MiddleCenter}
+        Dim changes = 0, offThread = False
         AddHandler lbl.CheckedChanged, Sub() changes += 1
+        AddHandler lbl.VisibleChanged, Sub() offThread = offThread Or lbl.InvokeRequired
         Dim f = Host(lbl)
         Run(f, Sub()
             Dim shot = Grab(lbl)
@@ -150,6 +152,10 @@ Public Class ControlTests
             Assert.Equal(1, changes)
             MoveTo(f, 350, 250)
             Assert.True(Count(Grab(lbl), Color.Lime) > 50)
+            Ui(Sub() lbl.Enabled = False)
+            Assert.True(Painted(lbl, Color.LightGray) > 5)
+            Ui(Sub() lbl.Enabled = True)
+            Assert.True(Painted(lbl, Color.Lime) > 5)
             Dim seenHidden = False
             Ui(Sub() lbl.IsFlashing = True)
             For i = 1 To 20
@@ -160,6 +166,10 @@ Public Class ControlTests
             Thread.Sleep(600)
             Assert.True(seenHidden)
             Assert.True(lbl.Visible)
+            Assert.False(offThread)
+            Ui(Sub() lbl.BackColor = Color.Yellow)
+            Ui(Sub() lbl.Checked = False)
+            Assert.True(Count(Grab(lbl), Color.Yellow) > 1000)
         End Sub)
     End Sub
 
