@@ -458,7 +458,7 @@ Public Class i68TextBox
                 Case BorderStyles.FixedPadded
                     BorderStyle = BorderStyle.None
                     HavetoDrawBorder = True
-                Case BorderStyles.FixedSingle
+                Case BorderStyles.FixedSingle, BorderStyles.FixedEnlarged, BorderStyles.InsetSingle
                     BorderStyle = BorderStyle.None
                     HavetoDrawBorder = True
                 Case BorderStyles.None

@@ -279,7 +279,7 @@ Public Class i68MaskedTextBox
                     ' borderstyle None and draw a bold border inside the default borderstyle
                     BorderStyle = BorderStyle.None
                     HavetoDrawBorder = True
-                Case BorderStyles.FixedSingle
+                Case BorderStyles.FixedSingle, BorderStyles.FixedEnlarged, BorderStyles.InsetSingle
                     BorderStyle = BorderStyle.None
                     HavetoDrawBorder = True
                 Case BorderStyles.None

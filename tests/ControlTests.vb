@@ -202,6 +202,10 @@ Public Class ControlTests
                 Ui(Sub() c.Enabled = True)
                 Assert.True(Painted(c, Color.Pink) > 5)
             Next
+            Ui(Sub() box.BorderMode = i68TextBox.BorderStyles.None)
+            Ui(Sub() box.BorderMode = i68TextBox.BorderStyles.FixedEnlarged)
+            Ui(Sub() f.Refresh())
+            Assert.Equal(Color.Red.ToArgb(), Grab(f).GetPixel(16, 30).ToArgb())
         End Sub)
     End Sub
 
