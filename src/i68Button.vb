@@ -273,6 +273,7 @@ Public Class i68Button
 				If ((Me.BackgroundImageLayout = ImageLayout.Stretch) OrElse (Me.BackgroundImageLayout = ImageLayout.Zoom)) Then
 					destRect.Intersect(myClientRect)
 					MyGraphics.DrawImage(Me.BackgroundImage, destRect)
+					MyGraphics.Dispose()
 					Return
 				ElseIf (Me.BackgroundImageLayout = ImageLayout.None) Then
 					' None keeps the image's top-left corner, so only the right and bottom are
@@ -284,6 +285,7 @@ Public Class i68Button
 					' Make destRect relative to the image rectangle.
 					Dim sourceRect As New Rectangle(Point.Empty, newImageRect.Size)
 					MyGraphics.DrawImage(Me.BackgroundImage, newImageRect, sourceRect.X, sourceRect.Y, sourceRect.Width, sourceRect.Height, GraphicsUnit.Pixel)
+					MyGraphics.Dispose()
 					Return
 				Else
 
@@ -297,6 +299,7 @@ Public Class i68Button
 					Dim sourceRect As New Rectangle(sourcePoint, newImageRect.Size)
 
 					MyGraphics.DrawImage(Me.BackgroundImage, newImageRect, sourceRect.X, sourceRect.Y, sourceRect.Width, sourceRect.Height, GraphicsUnit.Pixel)
+					MyGraphics.Dispose()
 					Return
 				End If
 			Else
@@ -380,7 +383,7 @@ Public Class i68Button
 	End Sub
 
 	Protected Sub DrawFocusRectangle(ByVal e As PaintEventArgs)
-		If Not IsFocusActive Then
+		If IsFocusActive Then
 			Dim rc As Rectangle = ClientRectangle
 			rc.Inflate(-BorderSize, -BorderSize)
 			ControlPaint.DrawFocusRectangle(e.Graphics, rc)

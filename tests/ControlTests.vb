@@ -27,6 +27,7 @@ Public Class ControlTests
             Assert.Equal(2, clicks)
             MoveTo(f, 350, 250)
             Assert.Equal(Color.Red, btn.ForeColor)
+            Assert.True(Count(Grab(btn), Color.Black) > 100)
             Ui(Sub() btn.Enabled = False)
             Assert.NotEqual(Color.Red, btn.ForeColor)
             Assert.Equal(0, Count(Grab(btn), Color.Red))
