@@ -13,7 +13,7 @@ Public Class i68RadioButton
     Private _Checked As Boolean
 
     'The color used to fill the radio-circle when the control is checked
-    Private _CheckedColor As Color
+    Private _CheckedColor As Color = Color.Black
 
     'The dimension of the radio-circle
     Private _Diameter As Integer
@@ -108,8 +108,10 @@ Public Class i68RadioButton
             Dim rectF1 As New RectangleF(2, v, Diameter, Diameter)
             rectF1.Inflate(-1, -1)
 
-            .FillEllipse(New SolidBrush(circleColor), rectF1)
-            .DrawEllipse(New Pen(ControlPaint.Dark(circleColor, 0.05), 2), rectF1)
+            Using fill As New SolidBrush(circleColor), edge As New Pen(ControlPaint.Dark(circleColor, 0.05), 2)
+                .FillEllipse(fill, rectF1)
+                .DrawEllipse(edge, rectF1)
+            End Using
 
             'border-section
             Dim rect1 As New Rectangle(2, v, Diameter, Diameter)
@@ -119,14 +121,17 @@ Public Class i68RadioButton
             ' pass and then a 1-pixel accent. The accent must come second or the thick pen covers
             ' it. A transparent border colour skips all four arcs.
             If Not BorderColor = Color.Transparent Then
-                'shadow
-                .DrawArc(New Pen(ControlPaint.Dark(BorderColor, 0.5), BorderSize), rect1, 135, 180)
-                'boder
-                .DrawArc(New Pen(BorderColor, BorderSize), rect1, -45, 180)
-                'shadow
-                .DrawArc(New Pen(ControlPaint.Dark(BorderColor, 0.05), 1), rect1, -45, 180)
-                'light
-                .DrawArc(New Pen(ControlPaint.Light(BorderColor, 0.5), 1), rect1, 135, 180)
+                Using shadow As New Pen(ControlPaint.Dark(BorderColor, 0.5), BorderSize), border As New Pen(BorderColor, BorderSize),
+                      accent As New Pen(ControlPaint.Dark(BorderColor, 0.05), 1), light As New Pen(ControlPaint.Light(BorderColor, 0.5), 1)
+                    'shadow
+                    .DrawArc(shadow, rect1, 135, 180)
+                    'boder
+                    .DrawArc(border, rect1, -45, 180)
+                    'shadow
+                    .DrawArc(accent, rect1, -45, 180)
+                    'light
+                    .DrawArc(light, rect1, 135, 180)
+                End Using
             End If
         End With
 

@@ -82,7 +82,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub RadioButtonsCheckOneAtATime()
-        Dim r1 As New i68RadioButton With {.Location = New Point(10, 10), .Size = New Size(200, 40), .CheckedColor = Color.Lime,
+        Dim r1 As New i68RadioButton With {.Location = New Point(10, 10), .Size = New Size(200, 40),
             .Text = "first", .Font = New Font("DejaVu Sans", 16)}
         Dim r2 As New i68RadioButton With {.Location = New Point(10, 60), .Size = New Size(200, 40), .CheckedColor = Color.Lime,
             .Checked = True, .Text = "second", .Font = New Font("DejaVu Sans", 16)}
@@ -95,7 +95,7 @@ Public Class ControlTests
             Assert.True(r1.Checked)
             Assert.False(r2.Checked)
             MoveTo(f, 350, 250)
-            Assert.True(Count(Grab(r1), Color.Lime) > 100)
+            Assert.Equal(Color.Black.ToArgb(), Grab(r1).GetPixel(17, 20).ToArgb())
             Assert.Equal(0, Count(Grab(r2), Color.Lime))
         End Sub)
     End Sub
