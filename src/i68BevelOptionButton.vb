@@ -13,7 +13,7 @@ Public Class i68BevelOptionButton
     Private _BorderStyle As ButtonBorderStyle = ButtonBorderStyle.None
     Private _BorderSize As Single
     Private _SelectedBackColor As Color
-    Private _UnselectedBackColor As Color
+    Private _UnselectedBackColor As Color = SystemColors.Control
     Private _Text As String
     Private _IsRaised As Boolean
     Private _IsSelected As Boolean

@@ -122,9 +122,11 @@ Public Class ControlTests
     Public Sub BevelButtonTogglesSelection()
         Dim btn As New i68BevelOptionButton With {.Location = New Point(10, 10), .Size = New Size(160, 50), .UnselectedBackColor = Color.Gray,
             .SelectedBackColor = Color.Green, .Text = "WWW", .ForeColor = Color.Red, .Font = New Font("DejaVu Sans", 18)}
-        Dim f = Host(btn)
+        Dim bare As New i68BevelOptionButton With {.Location = New Point(10, 80)}
+        Dim f = Host(btn, bare)
         Run(f, Sub()
             Assert.True(Count(Grab(btn), Color.Red) > 50)
+            Assert.True(Count(Grab(bare), SystemColors.Control) > 1000)
             Click(btn)
             Assert.True(btn.IsSelected)
             MoveTo(f, 350, 250)
