@@ -129,6 +129,7 @@ Public Class i68ActiveButton
             g.Dispose()
         Else
             MyBase.OnPaintBackground(e)
+            g.Dispose()
         End If
         'Paint Area
         gPath = New System.Drawing.Drawing2D.GraphicsPath()
