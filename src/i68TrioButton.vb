@@ -61,7 +61,7 @@ Public Class i68TrioButton
         BackColorFirstOption = Color.FromArgb(180, 45, 95, 155)
         BackColorSecondOption = Color.FromArgb(180, 95, 45, 155)
         BackColorThirdOption = Color.FromArgb(180, 155, 45, 95)
-        HoverBackColor = ControlPaint.Light(BackColorFirstOption, 0.02)
+        HoverBackColor = ControlPaint.Light(BackColorFirstOption, 0.05)
         StoredBackcolor = BackColor
         BorderStyle = BorderStyles.Solid
         BorderSize = 1
