@@ -27,6 +27,7 @@ Public Class ControlTests
             Assert.Equal(2, clicks)
             MoveTo(f, 350, 250)
             Assert.Equal(Color.Red, btn.ForeColor)
+            Assert.True(Count(Grab(btn), Color.Black) > 100)
             Ui(Sub() btn.Enabled = False)
             Assert.NotEqual(Color.Red, btn.ForeColor)
             Assert.Equal(0, Count(Grab(btn), Color.Red))
@@ -81,7 +82,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub RadioButtonsCheckOneAtATime()
-        Dim r1 As New i68RadioButton With {.Location = New Point(10, 10), .Size = New Size(200, 40), .CheckedColor = Color.Lime,
+        Dim r1 As New i68RadioButton With {.Location = New Point(10, 10), .Size = New Size(200, 40),
             .Text = "first", .Font = New Font("DejaVu Sans", 16)}
         Dim r2 As New i68RadioButton With {.Location = New Point(10, 60), .Size = New Size(200, 40), .CheckedColor = Color.Lime,
             .Checked = True, .Text = "second", .Font = New Font("DejaVu Sans", 16)}
@@ -94,7 +95,7 @@ Public Class ControlTests
             Assert.True(r1.Checked)
             Assert.False(r2.Checked)
             MoveTo(f, 350, 250)
-            Assert.True(Count(Grab(r1), Color.Lime) > 100)
+            Assert.Equal(Color.Black.ToArgb(), Grab(r1).GetPixel(17, 20).ToArgb())
             Assert.Equal(0, Count(Grab(r2), Color.Lime))
         End Sub)
     End Sub
@@ -121,9 +122,11 @@ Public Class ControlTests
     Public Sub BevelButtonTogglesSelection()
         Dim btn As New i68BevelOptionButton With {.Location = New Point(10, 10), .Size = New Size(160, 50), .UnselectedBackColor = Color.Gray,
             .SelectedBackColor = Color.Green, .Text = "WWW", .ForeColor = Color.Red, .Font = New Font("DejaVu Sans", 18)}
-        Dim f = Host(btn)
+        Dim bare As New i68BevelOptionButton With {.Location = New Point(10, 80)}
+        Dim f = Host(btn, bare)
         Run(f, Sub()
             Assert.True(Count(Grab(btn), Color.Red) > 50)
+            Assert.True(Count(Grab(bare), SystemColors.Control) > 1000)
             Click(btn)
             Assert.True(btn.IsSelected)
             MoveTo(f, 350, 250)
@@ -137,9 +140,11 @@ Public Class ControlTests
     <Fact>
     Public Sub LabelDrawsShadowChecksAndFlashes()
         Dim lbl As New i68Label With {.Location = New Point(10, 10), .Size = New Size(250, 50), .Text = "WWWW", .ForeColor = Color.Red,
-            .ShadowColor = Color.Blue, .IsCheckable = True, .CheckedForeColor = Color.Lime, .TextAlign = ContentAlignment.MiddleCenter}
-        Dim changes = 0
+            .ShadowColor = Color.Blue, .ShadowOffsets = New Point(3, 0), .CheckedBackcolor = Color.Cyan, .IsCheckable = True,
+            .CheckedForeColor = Color.Lime, .TextAlign = ContentAlignment.MiddleCenter}
+        Dim changes = 0, offThread = False
         AddHandler lbl.CheckedChanged, Sub() changes += 1
+        AddHandler lbl.VisibleChanged, Sub() offThread = offThread Or lbl.InvokeRequired
         Dim f = Host(lbl)
         Run(f, Sub()
             Dim shot = Grab(lbl)
@@ -150,6 +155,10 @@ Public Class ControlTests
             Assert.Equal(1, changes)
             MoveTo(f, 350, 250)
             Assert.True(Count(Grab(lbl), Color.Lime) > 50)
+            Ui(Sub() lbl.Enabled = False)
+            Assert.True(Painted(lbl, Color.LightGray) > 5)
+            Ui(Sub() lbl.Enabled = True)
+            Assert.True(Painted(lbl, Color.Lime) > 5)
             Dim seenHidden = False
             Ui(Sub() lbl.IsFlashing = True)
             For i = 1 To 20
@@ -160,6 +169,10 @@ Public Class ControlTests
             Thread.Sleep(600)
             Assert.True(seenHidden)
             Assert.True(lbl.Visible)
+            Assert.False(offThread)
+            Ui(Sub() lbl.BackColor = Color.Yellow)
+            Ui(Sub() lbl.Checked = False)
+            Assert.True(Count(Grab(lbl), Color.Yellow) > 1000)
         End Sub)
     End Sub
 
@@ -192,6 +205,10 @@ Public Class ControlTests
                 Ui(Sub() c.Enabled = True)
                 Assert.True(Painted(c, Color.Pink) > 5)
             Next
+            Ui(Sub() box.BorderMode = i68TextBox.BorderStyles.None)
+            Ui(Sub() box.BorderMode = i68TextBox.BorderStyles.FixedEnlarged)
+            Ui(Sub() f.Refresh())
+            Assert.Equal(Color.Red.ToArgb(), Grab(f).GetPixel(16, 30).ToArgb())
         End Sub)
     End Sub
 
