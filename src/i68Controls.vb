@@ -157,20 +157,24 @@ Public Class i68Label
         ' After DisableFlashing the loop stops on its next pass, up to FlashingInterval later, and
         ' also once EnableFlashing has started a newer thread. The label is shown and hidden on its
         ' own thread, through Invoke, once its window exists.
-        Do While isFlashingEnabled AndAlso myThread Is Threading.Thread.CurrentThread
-            If IsHandleCreated Then Invoke(New MethodInvoker(Sub()
-                                                                 Visible = Not Visible
-                                                                 Refresh()
-                                                             End Sub))
-            Threading.Thread.Sleep(FlashingInterval)
-        Loop
-        ' This leaves the label shown, whatever state the last toggle left it in.
-        If Not Visible AndAlso IsHandleCreated Then
-            Invoke(New MethodInvoker(Sub()
-                                         Visible = True
-                                         Refresh()
-                                     End Sub))
-        End If
+        ' A window closed meanwhile makes Invoke throw, and the flashing ends there.
+        Try
+            Do While isFlashingEnabled AndAlso myThread Is Threading.Thread.CurrentThread
+                If IsHandleCreated Then Invoke(New MethodInvoker(Sub()
+                                                                     Visible = Not Visible
+                                                                     Refresh()
+                                                                 End Sub))
+                Threading.Thread.Sleep(FlashingInterval)
+            Loop
+            ' This leaves the label shown, whatever state the last toggle left it in.
+            If Not Visible AndAlso IsHandleCreated Then
+                Invoke(New MethodInvoker(Sub()
+                                             Visible = True
+                                             Refresh()
+                                         End Sub))
+            End If
+        Catch ex As InvalidOperationException
+        End Try
     End Sub
     Public Sub Resize()
         ' AutoSize True makes the Label take its preferred size for the current text and font,
