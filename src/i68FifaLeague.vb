@@ -52,11 +52,11 @@ Public Class i68FifaLeague
         If dv.Count = 1 Then
             Me.LocalDBName = dv(0)("sourcetext")
 
-            Dim str As String = dv(0)("stringid")
+            Dim stringId As String = dv(0)("stringid")
             ' The id is the text after the 18-character prefix. For example,
             ' "LeagueName_Abbr15_13" gives 13.
-            Dim i As Integer = Len(str) - Len("LeagueName_Abbr15_")
-            Me.ID = Val(Microsoft.VisualBasic.Right(str, i))
+            Dim suffixLength As Integer = Len(stringId) - Len("LeagueName_Abbr15_")
+            Me.ID = Val(Microsoft.VisualBasic.Right(stringId, suffixLength))
             found = True
         End If
 
