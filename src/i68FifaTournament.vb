@@ -7,9 +7,9 @@ Public Class i68FifaTournament
     Public Property ID As Integer
 
     Private Function SearchbyID(ByVal idText As String) As Boolean
-        Dim Code As New i68FifaTable
-        Code.DataTable = i68FifaManager.LocalDatabase.GetTable("LanguageStrings").ConvertToDataTable
-        Dim DV As New DataView(Code.DataTable)
+        Dim fifatable As New i68FifaTable
+        fifatable.DataTable = i68FifaManager.LocalDatabase.GetTable("LanguageStrings").ConvertToDataTable
+        Dim DV As New DataView(fifatable.DataTable)
 
         DV.Sort = "stringid"
         DV.RowStateFilter = DataViewRowState.CurrentRows
@@ -25,9 +25,9 @@ Public Class i68FifaTournament
     End Function
 
     Private Function SearchbyPartofName(ByVal name As String) As Boolean
-        Dim Code As New i68FifaTable
-        Code.DataTable = i68FifaManager.LocalDatabase.GetTable("LanguageStrings").ConvertToDataTable
-        Dim DV As New DataView(Code.DataTable)
+        Dim fifatable As New i68FifaTable
+        fifatable.DataTable = i68FifaManager.LocalDatabase.GetTable("LanguageStrings").ConvertToDataTable
+        Dim DV As New DataView(fifatable.DataTable)
         Dim TKID As String
         Dim SuffixLength As Integer
         DV.Sort = "sourcetext"
