@@ -77,8 +77,7 @@ Public Class i68FifaKit
     Public Function GetFileName() As String
         Try
             ' For example, team 1, type 0 and year 0 give "kit_1_0_0.rx3".
-            Dim str As String = "kit_" & TeamID.ToString & "_" & TypeID.ToString & "_" & Year.ToString & ".rx3"
-            Return str
+            Return "kit_" & TeamID.ToString & "_" & TypeID.ToString & "_" & Year.ToString & ".rx3"
         Catch ex As Exception
             Return Nothing
         End Try
