@@ -46,31 +46,31 @@ Public Class i68FifaPlayer
     Private Function FindbyName(name As String) As Boolean
         ' Expects "Lastname.Firstname", with the last name first. Input with fewer than two parts
         ' fails.
-        Dim str() As String = name.Split("."c)
+        Dim nameParts() As String = name.Split("."c)
 
-        If str.Count < 2 Then
+        If nameParts.Count < 2 Then
             Return False
         End If
 
         Dim lastname As New i68FifaName
         ' Each part is looked up as name text first and then as a name id.
-        If Not lastname.Search(str(0)) Then
+        If Not lastname.Search(nameParts(0)) Then
             Return False
         End If
 
         Dim firstname As New i68FifaName
-        If Not firstname.Search(str(1)) Then
+        If Not firstname.Search(nameParts(1)) Then
             Return False
         End If
 
-        If str.Count = 3 Then
-            Dim id As String = str(2)
+        If nameParts.Count = 3 Then
+            Dim id As String = nameParts(2)
 
             Return False
         End If
 
         ' Input with more than two dot-separated parts never matches.
-        If str.Count > 2 Then
+        If nameParts.Count > 2 Then
             Return False
         End If
 
