@@ -18,9 +18,7 @@ Public Class i68FifaPlayer
     Public Property OverallRating() As Integer
 
     Public Function CalculateOverallRate() As Integer
-        Dim rate As Integer = 0
-
-        Return rate
+        Return 0
     End Function
 
     ''' <summary>
@@ -64,8 +62,6 @@ Public Class i68FifaPlayer
         End If
 
         If nameParts.Count = 3 Then
-            Dim id As String = nameParts(2)
-
             Return False
         End If
 
