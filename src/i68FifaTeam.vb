@@ -496,8 +496,6 @@ Public Class i68FifaTeam
         dv.Sort = "teamname"
         dv.RowStateFilter = DataViewRowState.CurrentRows
 
-        Dim ret As Boolean = False
-
         Console.WriteLine("begin:")
         If dv.Count > 0 Then
             For Each rowview As DataRowView In dv
