@@ -20,11 +20,9 @@ Public Class i68FifaName
         foundRows = fifatable.DataTable.Select(expression)
 
         Dim list As New List(Of Integer)
-        Dim id As Integer
         For Each row As DataRow In foundRows
             If row("nameid") <> Me.ID Then
-                id = row("nameid")
-                list.Add(id)
+                list.Add(row("nameid"))
             End If
         Next
 
