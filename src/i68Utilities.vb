@@ -539,7 +539,7 @@ Public Module i68Utilities
         For Each file As IO.FileInfo In files
             Try
                 If (file.Attributes And IO.FileAttributes.System) <> 0 Then
-                    file.Attributes = CType(file.Attributes And Not IO.FileAttributes.System, IO.FileAttributes)
+                    file.Attributes = file.Attributes And Not IO.FileAttributes.System
                 End If
             Catch ex As Exception
                 Return False
