@@ -1002,7 +1002,7 @@ Public Module i68Utilities
     ''' ended with ".".
     ''' </summary>
     Public Function GetShorted(ByVal str As String, ByVal maxlenght As Integer) As String
-        Dim removelettercount, lettercount, wordslenght, wordscount, i, skipspaces As Integer
+        Dim removelettercount, lettercount, longestwordindex, droppedwordindex, i, keptletters As Integer
         Dim thestr As String = ""
         Dim words As String()
         Dim singleword As String
@@ -1011,14 +1011,14 @@ Public Module i68Utilities
         If removelettercount >= 4 Then mustremoveletter = True
 
         words = Split(str, " ")
-        wordscount = -1
+        droppedwordindex = -1
         If words.Count > 1 Then
             For Each singleword In words
                 singleword = Trim(singleword)
-                If Len(singleword) >= Len(words(wordslenght)) Then wordslenght = i
+                If Len(singleword) >= Len(words(longestwordindex)) Then longestwordindex = i
                 If Len(singleword) = 2 And mustremoveletter = True Then
                     mustremoveletter = False
-                    wordscount = i
+                    droppedwordindex = i
                 Else
                     lettercount = lettercount + Len(singleword.Trim) + 1
                     If lettercount >= maxlenght Then Exit For
@@ -1028,18 +1028,18 @@ Public Module i68Utilities
             Next
             removelettercount = lettercount - maxlenght
             For k = 0 To Math.Min(i, words.Count - 1)
-                If (wordscount < 0 Or k <> wordscount) Then
-                    If k = wordslenght And lettercount > maxlenght Then
-                        skipspaces = Len(words(k)) - removelettercount
-                        thestr = thestr & Left(words(k), skipspaces) & ". "
+                If (droppedwordindex < 0 Or k <> droppedwordindex) Then
+                    If k = longestwordindex And lettercount > maxlenght Then
+                        keptletters = Len(words(k)) - removelettercount
+                        thestr = thestr & Left(words(k), keptletters) & ". "
                     Else
                         thestr = thestr & words(k) & " "
                     End If
                 End If
             Next
         Else
-            Dim firstwordlenght As Integer = words(0).Length
-            If firstwordlenght <= maxlenght Then
+            Dim firstwordlength As Integer = words(0).Length
+            If firstwordlength <= maxlenght Then
                 thestr = str
             Else
                 thestr = Left(str, maxlenght - 1) & "."
