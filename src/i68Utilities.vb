@@ -233,35 +233,35 @@ Public Module i68Utilities
         color = color.Replace("#", "")
         color = color.Replace("%", "")
 
-        Dim thedefaultcolor As Color
+        Dim thecolor As Color
         Dim convert As ColorConverter
         Dim convert2 As ColorConverter
         Dim g, r, b, a As Byte
         Try
-            thedefaultcolor = Nothing
+            thecolor = Nothing
             Select Case Len(color) - 6
                 Case 0
                     'First 8 - yes I know this can be done without a separate case :)
                     convert = New ColorConverter
-                    thedefaultcolor = CType(convert.ConvertFromString("#FF" + color),
+                    thecolor = CType(convert.ConvertFromString("#FF" + color),
                                             Color)
-                    SetColorbyValues = thedefaultcolor
+                    SetColorbyValues = thecolor
                     Exit Function
 
                 Case 2
                     ' Second 8
                     convert2 = New ColorConverter
-                    thedefaultcolor = CType(convert2.ConvertFromString("#" + color),
+                    thecolor = CType(convert2.ConvertFromString("#" + color),
                                             Color)
-                    SetColorbyValues = thedefaultcolor
+                    SetColorbyValues = thecolor
                     Exit Function
                 Case 3
                     ' Third 8
                     r = CByte(color.Substring(0, 3))
                     g = CByte(color.Substring(3, 3))
                     b = CByte(color.Substring(6, 3))
-                    thedefaultcolor = Drawing.Color.FromArgb(255, r, g, b)
-                    SetColorbyValues = thedefaultcolor
+                    thecolor = Drawing.Color.FromArgb(255, r, g, b)
+                    SetColorbyValues = thecolor
                     Exit Function
                 Case 6
                     ' Fourth 8
@@ -269,8 +269,8 @@ Public Module i68Utilities
                     r = CByte(color.Substring(3, 3))
                     g = CByte(color.Substring(6, 3))
                     b = CByte(color.Substring(9, 3))
-                    thedefaultcolor = Drawing.Color.FromArgb(a, r, g, b)
-                    SetColorbyValues = thedefaultcolor
+                    thecolor = Drawing.Color.FromArgb(a, r, g, b)
+                    SetColorbyValues = thecolor
                     Exit Function
 
                 Case Else
