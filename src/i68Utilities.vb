@@ -924,10 +924,10 @@ Public Module i68Utilities
 
 #Region "Web Tools"
     Public Function GetDownloadsSpecialFolder() As String
-        Dim pathExe As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+        Dim pathDocuments As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         ' Plain text substitution, case-sensitive and applied to every occurrence. A documents
         ' path without "Documents" in it comes back unchanged.
-        Dim pathDownloads As String = Replace(pathExe, "Documents", "Downloads")
+        Dim pathDownloads As String = Replace(pathDocuments, "Documents", "Downloads")
         Return pathDownloads
     End Function
 
