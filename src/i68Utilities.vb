@@ -836,8 +836,7 @@ Public Module i68Utilities
         Try
             Dim mystr As String = Path.GetDirectoryName(filename)
             If mystr <> "" Then mystr = mystr & "\"
-            Dim myresult As String = mystr & Path.GetFileNameWithoutExtension(filename) & newextension
-            Return myresult
+            Return mystr & Path.GetFileNameWithoutExtension(filename) & newextension
         Catch ex As Exception
             Return Nothing
         End Try
@@ -927,8 +926,7 @@ Public Module i68Utilities
         Dim pathDocuments As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         ' Plain text substitution, case-sensitive and applied to every occurrence. A documents
         ' path without "Documents" in it comes back unchanged.
-        Dim pathDownloads As String = Replace(pathDocuments, "Documents", "Downloads")
-        Return pathDownloads
+        Return Replace(pathDocuments, "Documents", "Downloads")
     End Function
 
     Public Function IsSiteUp(ByVal url As String, ByVal credentials As ICredentials) As Boolean
