@@ -943,7 +943,7 @@ Public Module i68Utilities
                 ' conversion and also returns False.
                 req.Method = "HEAD"
                 Using resp As HttpWebResponse = req.GetResponse()
-                    result = If(resp Is Nothing, False, resp.StatusCode = 200)
+                    result = If(resp Is Nothing, False, resp.StatusCode = HttpStatusCode.OK)
                 End Using
             Catch ex As Exception
                 Return False
