@@ -39,7 +39,7 @@ Public Class i68RARManager
         Try
 
             Using stream = IO.File.OpenRead(ArchiveName)
-                ' KeepStreamsOpen leaves closing the file stream to the Using block.
+                ' LeaveStreamOpen leaves closing the file stream to the Using block.
                 Dim reader As IReader = SharpCompress.Readers.ReaderFactory.Open(stream, New ReaderOptions With {.LeaveStreamOpen = True})
 
                 ' Without a target, files go to a temp folder under the user's Documents, and
