@@ -233,35 +233,35 @@ Public Module i68Utilities
         color = color.Replace("#", "")
         color = color.Replace("%", "")
 
-        Dim thedefaultcolor As Color
+        Dim thecolor As Color
         Dim convert As ColorConverter
         Dim convert2 As ColorConverter
         Dim g, r, b, a As Byte
         Try
-            thedefaultcolor = Nothing
+            thecolor = Nothing
             Select Case Len(color) - 6
                 Case 0
                     'First 8 - yes I know this can be done without a separate case :)
                     convert = New ColorConverter
-                    thedefaultcolor = CType(convert.ConvertFromString("#FF" + color),
+                    thecolor = CType(convert.ConvertFromString("#FF" + color),
                                             Color)
-                    SetColorbyValues = thedefaultcolor
+                    SetColorbyValues = thecolor
                     Exit Function
 
                 Case 2
                     ' Second 8
                     convert2 = New ColorConverter
-                    thedefaultcolor = CType(convert2.ConvertFromString("#" + color),
+                    thecolor = CType(convert2.ConvertFromString("#" + color),
                                             Color)
-                    SetColorbyValues = thedefaultcolor
+                    SetColorbyValues = thecolor
                     Exit Function
                 Case 3
                     ' Third 8
                     r = CByte(color.Substring(0, 3))
                     g = CByte(color.Substring(3, 3))
                     b = CByte(color.Substring(6, 3))
-                    thedefaultcolor = Drawing.Color.FromArgb(255, r, g, b)
-                    SetColorbyValues = thedefaultcolor
+                    thecolor = Drawing.Color.FromArgb(255, r, g, b)
+                    SetColorbyValues = thecolor
                     Exit Function
                 Case 6
                     ' Fourth 8
@@ -269,8 +269,8 @@ Public Module i68Utilities
                     r = CByte(color.Substring(3, 3))
                     g = CByte(color.Substring(6, 3))
                     b = CByte(color.Substring(9, 3))
-                    thedefaultcolor = Drawing.Color.FromArgb(a, r, g, b)
-                    SetColorbyValues = thedefaultcolor
+                    thecolor = Drawing.Color.FromArgb(a, r, g, b)
+                    SetColorbyValues = thecolor
                     Exit Function
 
                 Case Else
@@ -539,7 +539,7 @@ Public Module i68Utilities
         For Each file As IO.FileInfo In files
             Try
                 If (file.Attributes And IO.FileAttributes.System) <> 0 Then
-                    file.Attributes = CType(file.Attributes And Not IO.FileAttributes.System, IO.FileAttributes)
+                    file.Attributes = file.Attributes And Not IO.FileAttributes.System
                 End If
             Catch ex As Exception
                 Return False
@@ -836,8 +836,7 @@ Public Module i68Utilities
         Try
             Dim mystr As String = Path.GetDirectoryName(filename)
             If mystr <> "" Then mystr = mystr & "\"
-            Dim myresult As String = mystr & Path.GetFileNameWithoutExtension(filename) & newextension
-            Return myresult
+            Return mystr & Path.GetFileNameWithoutExtension(filename) & newextension
         Catch ex As Exception
             Return Nothing
         End Try
@@ -924,11 +923,10 @@ Public Module i68Utilities
 
 #Region "Web Tools"
     Public Function GetDownloadsSpecialFolder() As String
-        Dim pathExe As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+        Dim pathDocuments As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         ' Plain text substitution, case-sensitive and applied to every occurrence. A documents
         ' path without "Documents" in it comes back unchanged.
-        Dim pathDownloads As String = Replace(pathExe, "Documents", "Downloads")
-        Return pathDownloads
+        Return Replace(pathDocuments, "Documents", "Downloads")
     End Function
 
     Public Function IsSiteUp(ByVal url As String, ByVal credentials As ICredentials) As Boolean
@@ -945,7 +943,7 @@ Public Module i68Utilities
                 ' conversion and also returns False.
                 req.Method = "HEAD"
                 Using resp As HttpWebResponse = req.GetResponse()
-                    result = If(resp Is Nothing, False, resp.StatusCode = 200)
+                    result = If(resp Is Nothing, False, resp.StatusCode = HttpStatusCode.OK)
                 End Using
             Catch ex As Exception
                 Return False
@@ -1002,7 +1000,7 @@ Public Module i68Utilities
     ''' ended with ".".
     ''' </summary>
     Public Function GetShorted(ByVal str As String, ByVal maxlenght As Integer) As String
-        Dim removelettercount, lettercount, wordslenght, wordscount, i, skipspaces As Integer
+        Dim removelettercount, lettercount, longestwordindex, droppedwordindex, i, keptletters As Integer
         Dim thestr As String = ""
         Dim words As String()
         Dim singleword As String
@@ -1011,14 +1009,14 @@ Public Module i68Utilities
         If removelettercount >= 4 Then mustremoveletter = True
 
         words = Split(str, " ")
-        wordscount = -1
+        droppedwordindex = -1
         If words.Count > 1 Then
             For Each singleword In words
                 singleword = Trim(singleword)
-                If Len(singleword) >= Len(words(wordslenght)) Then wordslenght = i
+                If Len(singleword) >= Len(words(longestwordindex)) Then longestwordindex = i
                 If Len(singleword) = 2 And mustremoveletter = True Then
                     mustremoveletter = False
-                    wordscount = i
+                    droppedwordindex = i
                 Else
                     lettercount = lettercount + Len(singleword.Trim) + 1
                     If lettercount >= maxlenght Then Exit For
@@ -1028,18 +1026,18 @@ Public Module i68Utilities
             Next
             removelettercount = lettercount - maxlenght
             For k = 0 To Math.Min(i, words.Count - 1)
-                If (wordscount < 0 Or k <> wordscount) Then
-                    If k = wordslenght And lettercount > maxlenght Then
-                        skipspaces = Len(words(k)) - removelettercount
-                        thestr = thestr & Left(words(k), skipspaces) & ". "
+                If (droppedwordindex < 0 Or k <> droppedwordindex) Then
+                    If k = longestwordindex And lettercount > maxlenght Then
+                        keptletters = Len(words(k)) - removelettercount
+                        thestr = thestr & Left(words(k), keptletters) & ". "
                     Else
                         thestr = thestr & words(k) & " "
                     End If
                 End If
             Next
         Else
-            Dim firstwordlenght As Integer = words(0).Length
-            If firstwordlenght <= maxlenght Then
+            Dim firstwordlength As Integer = words(0).Length
+            If firstwordlength <= maxlenght Then
                 thestr = str
             Else
                 thestr = Left(str, maxlenght - 1) & "."
