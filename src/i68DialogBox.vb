@@ -89,8 +89,7 @@ Public Class i68DialogBox
         If rectangle.Width = 0 Then rectangle.Width += 1
         If rectangle.Height = 0 Then rectangle.Height += 1
 
-        Dim H As IntPtr = Me.Handle
-        g = Graphics.FromHwnd(H)
+        g = Graphics.FromHwnd(Me.Handle)
 
         Dim PE As New PaintEventArgs(g, rectangle)
         ' The argument order is left, top, right, bottom. The left and top edges get the light
