@@ -165,10 +165,9 @@ Public Class i68MessageBox
         If rectangle.Width = 0 Then rectangle.Width += 1
         If rectangle.Height = 0 Then rectangle.Height += 1
 
-        Dim hDC As IntPtr = Me.Handle
         ' The passed Graphics is replaced by one for the whole window, which this method creates
         ' and therefore disposes.
-        g = Graphics.FromHwnd(hDC)
+        g = Graphics.FromHwnd(Me.Handle)
 
         Dim e As New PaintEventArgs(g, rectangle)
 
