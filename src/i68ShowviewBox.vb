@@ -266,8 +266,7 @@ Public Class i68ShowviewBox
 		If rectangle.Height = 0 Then rectangle.Height += 1
 		' Draws on a new Graphics for the window handle instead of the one passed in, and disposes
 		' it afterwards.
-		Dim mHDC As IntPtr = Me.Handle
-		g = Graphics.FromHwnd(mHDC)
+		g = Graphics.FromHwnd(Me.Handle)
 		Dim args As New PaintEventArgs(g, rectangle)
 
 		' Light top and left edges with dark bottom and right edges give a raised frame; CInt
