@@ -266,8 +266,7 @@ Public Class i68Navigator
         If Me.ClientRectangle.Height = 0 Then displayRectangle.Height += 1
         ' Reading Handle creates the window handle if it does not yet exist. Drawing uses its own
         ' Graphics rather than the one from OnPaint, and both objects are disposed at the end.
-        Dim iWindow As IntPtr = Me.Handle
-        Dim formGraphics As Graphics = Graphics.FromHwnd(iWindow)
+        Dim formGraphics As Graphics = Graphics.FromHwnd(Me.Handle)
         Dim paintEventArgs As New PaintEventArgs(formGraphics, displayRectangle)
         Select Case BorderStyle
             Case BorderStyles.None
