@@ -144,7 +144,6 @@ Public Class i68MessageBox
     End Sub
 
     Private Sub DrawArea(ByVal g As Graphics, ByVal rectangle As Rectangle)
-        Dim backup As Rectangle = rectangle
         ' LinearGradientBrush rejects a rectangle with zero width or height, so an empty area is
         ' widened to 1 pixel.
         If rectangle.Width = 0 Then rectangle.Width += 1
