@@ -247,8 +247,6 @@ Public Class i68ShowviewBox
     End Sub
 
     Private Sub DrawArea(g As Graphics, rectangle As Rectangle)
-		Dim originalrectangle As Rectangle = rectangle
-
 		' LinearGradientBrush throws on a zero-sized rectangle, so an empty area is widened to 1
 		' pixel.
 		If rectangle.Width = 0 Then rectangle.Width += 1
