@@ -240,7 +240,6 @@ Public Class i68Panel
     'Public functions
     Public Function SetImageOpacity(ByVal newopacity) As Drawing.Image
         Try
-            Dim newpicture As Drawing.Image
             ' The fade is always rebuilt from BackImage, the unfaded source, so repeated calls
             ' with different values do not compound.
             If Not IsNothing(BackImage) Then
@@ -254,8 +253,7 @@ Public Class i68Panel
                     iaAttributesPic.SetColorMatrix(mcxMatrixPic, Drawing.Imaging.ColorMatrixFlag.[Default], Drawing.Imaging.ColorAdjustType.Bitmap)
                     g.DrawImage(BackImage, New Drawing.Rectangle(0, 0, newpic.Width, newpic.Height), 0, 0, BackImage.Width, BackImage.Height, Drawing.GraphicsUnit.Pixel, iaAttributesPic)
                 End Using
-                newpicture = newpic
-                Return newpicture
+                Return newpic
             Else
                 Return Nothing 'Opacity not applicable
             End If
