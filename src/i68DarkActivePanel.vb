@@ -62,11 +62,6 @@ Public Class i68DarkActivePanel : Inherits i68Panel
     ''' skips both the opacity bump and the timer start.
     ''' </summary>
     Private Sub OnChildGotFocus(ByVal sender As Object, ByVal e As EventArgs)
-        Dim ch As Control
-        ch = sender
-        Dim tempname As String
-        tempname = ch.Name
-
         IsAnimationAllowed = False
     End Sub
     Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
