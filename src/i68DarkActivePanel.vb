@@ -61,18 +61,18 @@ Public Class i68DarkActivePanel : Inherits i68Panel
     ''' Each time the mouse enters a child, IsAnimationAllowed is cleared, so the next OnMouseEnter
     ''' skips both the opacity bump and the timer start.
     ''' </summary>
-    Private Sub OnChildGotFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnChildMouseEnter(ByVal sender As Object, ByVal e As EventArgs)
         IsAnimationAllowed = False
     End Sub
     Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
         MyBase.OnLayout(levent)
         Dim childControl As Control
 
-        ' This runs on every layout pass and attaches OnChildGotFocus to each child's MouseEnter,
+        ' This runs on every layout pass and attaches OnChildMouseEnter to each child's MouseEnter,
         ' once: the handler of an earlier pass is removed first.
         For Each childControl In Me.Controls
-            RemoveHandler childControl.MouseEnter, New EventHandler(AddressOf OnChildGotFocus)
-            AddHandler childControl.MouseEnter, New EventHandler(AddressOf OnChildGotFocus) 'RESET `ANIMATIONALLOWED
+            RemoveHandler childControl.MouseEnter, New EventHandler(AddressOf OnChildMouseEnter)
+            AddHandler childControl.MouseEnter, New EventHandler(AddressOf OnChildMouseEnter) 'RESET `ANIMATIONALLOWED
         Next childControl
     End Sub
 
