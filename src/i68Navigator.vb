@@ -340,16 +340,16 @@ Public Class i68Navigator
         ' maxoffset is 0 and so is the offset.
         Me.LowerObjectOffset = Math.Min(maxoffset, CInt((maxoffset - 1) * Rnd()) + 1)
         ' CInt(4 * r) + 1 gives a dot from 1 to 5 when all five dots show.
-        Dim num As Integer = CInt((buttonsmax - 1) * Rnd()) + 1
+        Dim buttonNumber As Integer = CInt((buttonsmax - 1) * Rnd()) + 1
         'Nel caso in cui CurrentObject prende le connotazioni dei bottoni quindi è inverso
         If Me.NavigationOrder = NavigationOrders.Crescent Then
             ' The offset is set before CurrentObject because the CurrentObject setter recomputes
             ' the checked dot from the offset and then raises CurrentObjectChanged.
-            Me.CurrentObject = num + Me.LowerObjectOffset
+            Me.CurrentObject = buttonNumber + Me.LowerObjectOffset
         Else
-            ' In Decrescent order dots count down. With offset 2, five dots and num 2, this gives
-            ' object 2 + 5 - 2 + 1 = 6.
-            Me.CurrentObject = Me.LowerObjectOffset + buttonsmax - num + 1
+            ' In Decrescent order dots count down. With offset 2, five dots and buttonNumber 2, this
+            ' gives object 2 + 5 - 2 + 1 = 6.
+            Me.CurrentObject = Me.LowerObjectOffset + buttonsmax - buttonNumber + 1
         End If
     End Sub
 
