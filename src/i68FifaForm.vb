@@ -159,8 +159,8 @@ Public Class i68FifaForm
     ''' Every text comes from the language file and falls back to the English literal when the key
     ''' reads empty. The section starts as StatusStrings and carries through the With block, so
     ''' cases that set only KeyName read from StatusStrings. States with no case here, such as
-    ''' Releasing or Connecting-free gaps like Initializing and Closing with a work state other than
-    ''' Progressing or Completed, leave the label text unchanged.
+    ''' Releasing, and Initializing or Closing with a work state other than Progressing or
+    ''' Completed, leave the label text unchanged.
     ''' </summary>
     Protected Friend Sub SetStatusLabel()
         Dim NewStatus As String = ""
