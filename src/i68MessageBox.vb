@@ -144,7 +144,6 @@ Public Class i68MessageBox
     End Sub
 
     Private Sub DrawArea(ByVal g As Graphics, ByVal rectangle As Rectangle)
-        Dim backup As Rectangle = rectangle
         ' LinearGradientBrush rejects a rectangle with zero width or height, so an empty area is
         ' widened to 1 pixel.
         If rectangle.Width = 0 Then rectangle.Width += 1
@@ -165,10 +164,9 @@ Public Class i68MessageBox
         If rectangle.Width = 0 Then rectangle.Width += 1
         If rectangle.Height = 0 Then rectangle.Height += 1
 
-        Dim hDC As IntPtr = Me.Handle
         ' The passed Graphics is replaced by one for the whole window, which this method creates
         ' and therefore disposes.
-        g = Graphics.FromHwnd(hDC)
+        g = Graphics.FromHwnd(Me.Handle)
 
         Dim e As New PaintEventArgs(g, rectangle)
 

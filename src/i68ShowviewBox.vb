@@ -247,8 +247,6 @@ Public Class i68ShowviewBox
     End Sub
 
     Private Sub DrawArea(g As Graphics, rectangle As Rectangle)
-		Dim originalrectangle As Rectangle = rectangle
-
 		' LinearGradientBrush throws on a zero-sized rectangle, so an empty area is widened to 1
 		' pixel.
 		If rectangle.Width = 0 Then rectangle.Width += 1
@@ -266,8 +264,7 @@ Public Class i68ShowviewBox
 		If rectangle.Height = 0 Then rectangle.Height += 1
 		' Draws on a new Graphics for the window handle instead of the one passed in, and disposes
 		' it afterwards.
-		Dim mHDC As IntPtr = Me.Handle
-		g = Graphics.FromHwnd(mHDC)
+		g = Graphics.FromHwnd(Me.Handle)
 		Dim args As New PaintEventArgs(g, rectangle)
 
 		' Light top and left edges with dark bottom and right edges give a raised frame; CInt
