@@ -3,7 +3,7 @@ Imports System.Reflection.Assembly
 Imports FifaLibrary14
 Imports SharpCompress
 Imports SharpCompress.Common
-Imports SharpCompress.Reader
+Imports SharpCompress.Readers
 ''' <summary>
 ''' Base form for the tools. Derived forms drive it through AppStatus and WorkStatus, and the status
 ''' label text, cursor, flashing and CanExitApp all follow those two properties.
