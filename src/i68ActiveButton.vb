@@ -17,7 +17,7 @@ Public Class i68ActiveButton
     Dim NotSelectedBorderSize As Single
     Dim RaisedBorderSize As Single = 1.0F
     Dim SelectedBorderSize As Single
-    Dim _BorderColor As Color, _BorderStyle As ButtonBorderStyle = 0, _BorderSize As Single, _ButtonColor As Color
+    Dim _BorderColor As Color, _BorderStyle As ButtonBorderStyle = ButtonBorderStyle.None, _BorderSize As Single, _ButtonColor As Color
     Dim _ButtonStyle As ButtonStyles
     Dim _FillStyle As FillTypes
     Dim _HoverBackColor As Color, _IsCheckable As Boolean, _IsMouseActive As Boolean
