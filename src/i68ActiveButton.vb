@@ -106,9 +106,6 @@ Public Class i68ActiveButton
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        Dim myRect As Rectangle
-        myRect = Me.ClientRectangle
-        myRect = i68ActiveButton.AdjustRect(Me.ClientRectangle, Me.Padding)
         If Me.Text <> "" Then DrawString()
     End Sub
 
