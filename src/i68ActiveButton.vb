@@ -655,10 +655,10 @@ Public Class i68ActiveButton
     End Sub
 
     Protected Sub DrawString()
-        Dim myComplete As Color = Me.ForeColor
+        Dim myTextColor As Color = Me.ForeColor
 
         If Me.Enabled = False Then
-            If (Me.DisabledMode = DisabledModes.ForecolorOnly) Or (Me.DisabledMode = DisabledModes.Full) Then myComplete = ControlPaint.Light(Color.Gray, 0.8)
+            If (Me.DisabledMode = DisabledModes.ForecolorOnly) Or (Me.DisabledMode = DisabledModes.Full) Then myTextColor = ControlPaint.Light(Color.Gray, 0.8)
         End If
 
         Dim myWidth As Integer, myHeight As Integer
@@ -670,7 +670,7 @@ Public Class i68ActiveButton
         myWidth = CLng(Me.Width - myMesSize.Width) \ 2
         myHeight = CLng(Me.Height - myMesSize.Height) \ 2
 
-        Dim myBrush As New SolidBrush(myComplete)
+        Dim myBrush As New SolidBrush(myTextColor)
         myG.DrawString(Me.Text, Me.Font, myBrush, myWidth, myHeight)
         myBrush.Dispose()
 
