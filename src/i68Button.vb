@@ -137,30 +137,30 @@ Public Class i68Button
 	''' the bounds unchanged.
 	''' </summary>
 	Private Function CalculateBackgroundImageRectangle(ByVal bounds As Rectangle, ByVal imageLayout As ImageLayout) As Rectangle
-		Dim newClientRectangle As Rectangle = bounds
+		Dim imageRectangle As Rectangle = bounds
 		If (Not Me.BackgroundImage Is Nothing) Then
 			Select Case imageLayout
 				Case ImageLayout.None
-					newClientRectangle.Size = Me.BackgroundImage.Size
+					imageRectangle.Size = Me.BackgroundImage.Size
 					Exit Select
 				Case ImageLayout.Tile
 					Exit Select
 				Case ImageLayout.Center
 					Dim sz As Size = Me.BackgroundImage.Size
-					newClientRectangle.Size = sz
+					imageRectangle.Size = sz
 					Dim clientSize As Size = bounds.Size
 					' Centring applies only along an axis where the client is larger; otherwise
 					' the image keeps the bounds' origin and overhangs. The offset uses the size
 					' only, not bounds.X or bounds.Y.
 					If (clientSize.Width > sz.Width) Then
-						newClientRectangle.X = CInt(((clientSize.Width - sz.Width) / 2))
+						imageRectangle.X = CInt(((clientSize.Width - sz.Width) / 2))
 					End If
 					If (clientSize.Height > sz.Height) Then
-						newClientRectangle.Y = CInt(((clientSize.Height - sz.Height) / 2))
+						imageRectangle.Y = CInt(((clientSize.Height - sz.Height) / 2))
 					End If
 					Exit Select
 				Case ImageLayout.Stretch
-					newClientRectangle.Size = bounds.Size
+					imageRectangle.Size = bounds.Size
 					Exit Select
 				Case ImageLayout.Zoom
 					Dim imageSize As Size = Me.BackgroundImage.Size
@@ -170,22 +170,22 @@ Public Class i68Button
 					' 100 give scales 2 and 1, so the image is 100 x 100 at X = (200 - 100) / 2 =
 					' 50.
 					If (WidthScale >= HeightScale) Then
-						newClientRectangle.Height = bounds.Height
-						newClientRectangle.Width = CInt(((imageSize.Width * HeightScale) + 0.5))
+						imageRectangle.Height = bounds.Height
+						imageRectangle.Width = CInt(((imageSize.Width * HeightScale) + 0.5))
 						If (bounds.X >= 0) Then
-							newClientRectangle.X = CInt(((bounds.Width - newClientRectangle.Width) / 2))
+							imageRectangle.X = CInt(((bounds.Width - imageRectangle.Width) / 2))
 						End If
 					Else
-						newClientRectangle.Width = bounds.Width
-						newClientRectangle.Height = CInt(((imageSize.Height * WidthScale) + 0.5))
+						imageRectangle.Width = bounds.Width
+						imageRectangle.Height = CInt(((imageSize.Height * WidthScale) + 0.5))
 						If (bounds.Y >= 0) Then
-							newClientRectangle.Y = CInt(((bounds.Height - newClientRectangle.Height) / 2))
+							imageRectangle.Y = CInt(((bounds.Height - imageRectangle.Height) / 2))
 						End If
 					End If
 					Exit Select
 			End Select
 		End If
-		Return newClientRectangle
+		Return imageRectangle
 	End Function
 
 	Private Sub CustomizeLayout()
