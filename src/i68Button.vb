@@ -128,7 +128,7 @@ Public Class i68Button
 		End If
 		BaseRect.Width -= Pad.Horizontal
 		BaseRect.Height -= Pad.Vertical
-		BaseRect.Offset(CSng(Pad.Left), CSng(Pad.Top))
+		BaseRect.Offset(Pad.Left, Pad.Top)
 		Return BaseRect
 	End Function
 
