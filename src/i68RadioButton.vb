@@ -81,8 +81,6 @@ Public Class i68RadioButton
 
     Protected Sub DrawRadioCircle(ByVal pe As PaintEventArgs)
 
-        Dim baseRect As Rectangle = i68Utilities.AdjustRect(Me.ClientRectangle, Me.Padding)
-
         pe.Graphics.SmoothingMode = SmoothingMode.AntiAlias
 
         ' Integer division centres the circle vertically: Height 40 and Diameter 30 give v = 5.
