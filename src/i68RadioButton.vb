@@ -103,17 +103,17 @@ Public Class i68RadioButton
 
             ' The circle starts 2 pixels from the left edge and shrinks by 1 pixel per side:
             ' Diameter 30 draws a 28-pixel circle at x = 3, y = v + 1.
-            Dim rectF1 As New RectangleF(2, v, Diameter, Diameter)
-            rectF1.Inflate(-1, -1)
+            Dim fillRect As New RectangleF(2, v, Diameter, Diameter)
+            fillRect.Inflate(-1, -1)
 
             Using fill As New SolidBrush(circleColor), edge As New Pen(ControlPaint.Dark(circleColor, 0.05), 2)
-                .FillEllipse(fill, rectF1)
-                .DrawEllipse(edge, rectF1)
+                .FillEllipse(fill, fillRect)
+                .DrawEllipse(edge, fillRect)
             End Using
 
             'border-section
-            Dim rect1 As New Rectangle(2, v, Diameter, Diameter)
-            rect1.Inflate(-1, -1)
+            Dim borderRect As New Rectangle(2, v, Diameter, Diameter)
+            borderRect.Inflate(-1, -1)
 
             ' The two 180-degree arcs split the circle along a diagonal. Each half gets a thick
             ' pass and then a 1-pixel accent. The accent must come second or the thick pen covers
@@ -122,13 +122,13 @@ Public Class i68RadioButton
                 Using shadow As New Pen(ControlPaint.Dark(BorderColor, 0.5), BorderSize), border As New Pen(BorderColor, BorderSize),
                       accent As New Pen(ControlPaint.Dark(BorderColor, 0.05), 1), light As New Pen(ControlPaint.Light(BorderColor, 0.5), 1)
                     'shadow
-                    .DrawArc(shadow, rect1, 135, 180)
+                    .DrawArc(shadow, borderRect, 135, 180)
                     'boder
-                    .DrawArc(border, rect1, -45, 180)
+                    .DrawArc(border, borderRect, -45, 180)
                     'shadow
-                    .DrawArc(accent, rect1, -45, 180)
+                    .DrawArc(accent, borderRect, -45, 180)
                     'light
-                    .DrawArc(light, rect1, 135, 180)
+                    .DrawArc(light, borderRect, 135, 180)
                 End Using
             End If
         End With
