@@ -153,11 +153,11 @@ Public Class i68MaskedTextBox
                     ' around the control.
                     g = Me.Parent.CreateGraphics
                     Dim baseRect As Rectangle
-                    Dim 主框架 As Rectangle
-                    Dim 外框 As Rectangle
-                    Dim 面 As Rectangle
-                    Dim 内部框架 As Rectangle
-                    Dim 内部框架2 As Rectangle
+                    Dim boldRect As Rectangle
+                    Dim doubleInnerRect As Rectangle
+                    Dim enlargedLineRect As Rectangle
+                    Dim enlargedBandRect As Rectangle
+                    Dim doubleOuterRect As Rectangle
                     Select Case Me.BorderMode
                         Case BorderStyles.FixedSingle
                             ' At Location (10,20) and size 100x20 this gives (9,19,102,22), a
@@ -165,35 +165,35 @@ Public Class i68MaskedTextBox
                             baseRect = New Rectangle(Me.Location.X - 1, Me.Location.Y - 1, Me.Width + 2, Me.Height + 2)
                             ControlPaint.DrawBorder(g, baseRect, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
                         Case BorderStyles.FixedEnlarged
-                            内部框架 = New Rectangle(Me.Location.X - 3, Me.Location.Y - 2, Me.Width + 5, Me.Height + 4)
+                            enlargedBandRect = New Rectangle(Me.Location.X - 3, Me.Location.Y - 2, Me.Width + 5, Me.Height + 4)
                             ' A three-pixel band in the control's BackColor widens the field
                             ' visually before the outer line is drawn one pixel further out.
-                            ControlPaint.DrawBorder(g, 内部框架, Me.BackColor, 3, ButtonBorderStyle.Solid, Me.BackColor, 3, ButtonBorderStyle.Solid, Me.BackColor, 3, ButtonBorderStyle.Solid, Me.BackColor, 3, ButtonBorderStyle.Solid)
-                            面 = New Rectangle(Me.Location.X - 4, Me.Location.Y - 3, Me.Width + 7, Me.Height + 6)
-                            ControlPaint.DrawBorder(g, 面, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
+                            ControlPaint.DrawBorder(g, enlargedBandRect, Me.BackColor, 3, ButtonBorderStyle.Solid, Me.BackColor, 3, ButtonBorderStyle.Solid, Me.BackColor, 3, ButtonBorderStyle.Solid, Me.BackColor, 3, ButtonBorderStyle.Solid)
+                            enlargedLineRect = New Rectangle(Me.Location.X - 4, Me.Location.Y - 3, Me.Width + 7, Me.Height + 6)
+                            ControlPaint.DrawBorder(g, enlargedLineRect, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
                         Case BorderStyles.FixedDouble
-                            外框 = New Rectangle(Me.Location.X - 1, Me.Location.Y - 1, Me.Width + 2, Me.Height + 2)
-                            ControlPaint.DrawBorder(g, 外框, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
-                            内部框架2 = New Rectangle(Me.Location.X - 3, Me.Location.Y - 3, Me.Width + 6, Me.Height + 6)
-                            ControlPaint.DrawBorder(g, 内部框架2, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
+                            doubleInnerRect = New Rectangle(Me.Location.X - 1, Me.Location.Y - 1, Me.Width + 2, Me.Height + 2)
+                            ControlPaint.DrawBorder(g, doubleInnerRect, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
+                            doubleOuterRect = New Rectangle(Me.Location.X - 3, Me.Location.Y - 3, Me.Width + 6, Me.Height + 6)
+                            ControlPaint.DrawBorder(g, doubleOuterRect, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
                         Case BorderStyles.FixedBold
                             ' FixedBold = 5: a bold border around the control
-                            主框架 = New Rectangle(Me.Location.X - 3, Me.Location.Y - 3, Me.Width + 6, Me.Height + 6)
+                            boldRect = New Rectangle(Me.Location.X - 3, Me.Location.Y - 3, Me.Width + 6, Me.Height + 6)
                             ' Three pixels wide from X-3 to X-1, so the bold border touches the
                             ' control with no gap.
-                            ControlPaint.DrawBorder(g, 主框架, Me.BorderColor, 3, ButtonBorderStyle.Solid, Me.BorderColor, 3, ButtonBorderStyle.Solid, Me.BorderColor, 3, ButtonBorderStyle.Solid, Me.BorderColor, 3, ButtonBorderStyle.Solid)
+                            ControlPaint.DrawBorder(g, boldRect, Me.BorderColor, 3, ButtonBorderStyle.Solid, Me.BorderColor, 3, ButtonBorderStyle.Solid, Me.BorderColor, 3, ButtonBorderStyle.Solid, Me.BorderColor, 3, ButtonBorderStyle.Solid)
                         Case BorderStyles.FixedPadded
-                            Dim 主框架3 As Rectangle
+                            Dim paddedRect As Rectangle
                             ' FixedPadded = 6: a single line with a padded border
-                            主框架3 = New Rectangle(Me.Location.X - 3, Me.Location.Y - 3, Me.Width + 6, Me.Height + 6)
+                            paddedRect = New Rectangle(Me.Location.X - 3, Me.Location.Y - 3, Me.Width + 6, Me.Height + 6)
                             ' Same rectangle as FixedBold but only one pixel wide, leaving a
                             ' two-pixel gap of parent background.
-                            ControlPaint.DrawBorder(g, 主框架3, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
+                            ControlPaint.DrawBorder(g, paddedRect, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid, Me.BorderColor, 1, ButtonBorderStyle.Solid)
                         Case BorderStyles.InsetSingle
-                            Dim 主框架4 As Rectangle
+                            Dim insetRect As Rectangle
                             ' InsetSingle = 7: a single inset line
-                            主框架4 = New Rectangle(Me.Location.X - 1, Me.Location.Y - 1, Me.Width + 2, Me.Height + 2)
-                            ControlPaint.DrawBorder(g, 主框架4, Me.BorderColor, 1, ButtonBorderStyle.Inset, Me.BorderColor, 1, ButtonBorderStyle.Inset, Me.BorderColor, 1, ButtonBorderStyle.Inset, Me.BorderColor, 1, ButtonBorderStyle.Inset)
+                            insetRect = New Rectangle(Me.Location.X - 1, Me.Location.Y - 1, Me.Width + 2, Me.Height + 2)
+                            ControlPaint.DrawBorder(g, insetRect, Me.BorderColor, 1, ButtonBorderStyle.Inset, Me.BorderColor, 1, ButtonBorderStyle.Inset, Me.BorderColor, 1, ButtonBorderStyle.Inset, Me.BorderColor, 1, ButtonBorderStyle.Inset)
                     End Select
                     ' The Graphics comes from CreateGraphics, so it is disposed here on every
                     ' paint.
