@@ -217,37 +217,37 @@ Public Class i68MaskedTextBox
     ''' AlphanumericsOnly.
     ''' </summary>
     Private Sub i68MaskedTextBox_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        Dim X As Short = Asc(e.KeyChar)
+        Dim keyAscii As Short = Asc(e.KeyChar)
         Select Case Me.MaskStyle
             Case MaskStyles.AlphanumericsOnly
-                Select Case X
+                Select Case keyAscii
                     Case 8, 24 ' allow backspace and ctrl+X
                     Case Asc("0") To Asc("9")
                     Case Asc("A") To Asc("Z")
                     Case Asc("a") To Asc("z")
                     Case Else
                         Beep()
-                        X = 0
+                        keyAscii = 0
                 End Select
             Case MaskStyles.AlphabeticsOnly
-                Select Case X
+                Select Case keyAscii
                     Case 8, 24 ' allow backspace and ctrl+X
                     Case Asc("A") To Asc("Z")
                     Case Asc("a") To Asc("z")
                     Case Else
                         Beep()
-                        X = 0
+                        keyAscii = 0
                 End Select
             Case MaskStyles.NumericsOnly
-                Select Case X
+                Select Case keyAscii
                     Case 8, 24 ' allow backspace and ctrl+X
                     Case Asc("0") To Asc("9")
                     Case Else
                         Beep()
-                        X = 0
+                        keyAscii = 0
                 End Select
         End Select
-        e.KeyChar = Chr(X)
+        e.KeyChar = Chr(keyAscii)
     End Sub
 #End Region
 
