@@ -584,8 +584,8 @@ Public Class i68ActiveButton
 
                     ' the wrapping is not affected by scale or mirroring
                     ' get a rectangle that has the image unscaled and unmirrored in the wrap rectangles space
-                    Dim translatedWrapRectangle As Point = New Point(wrapRectangle.X - layoutRectangle.X, wrapRectangle.Y - layoutRectangle.Y)
-                    Dim r2 As Rectangle = New Rectangle(translatedWrapRectangle, wrapRectangle.Size)
+                    Dim translatedWrapPoint As Point = New Point(wrapRectangle.X - layoutRectangle.X, wrapRectangle.Y - layoutRectangle.Y)
+                    Dim r2 As Rectangle = New Rectangle(translatedWrapPoint, wrapRectangle.Size)
                     g.DrawImage(BackgroundImage, wrapRectangle, r2.X, r2.Y, r2.Width, r2.Height, GraphicsUnit.Pixel)
                     Return
                 End If
