@@ -17,7 +17,7 @@ Public Class i68ActiveButton
     Dim NotSelectedBorderSize As Single
     Dim RaisedBorderSize As Single = 1.0F
     Dim SelectedBorderSize As Single
-    Dim _BorderColor As Color, _BorderStyle As ButtonBorderStyle = 0, _BorderSize As Single, _ButtonColor As Color
+    Dim _BorderColor As Color, _BorderStyle As ButtonBorderStyle = ButtonBorderStyle.None, _BorderSize As Single, _ButtonColor As Color
     Dim _ButtonStyle As ButtonStyles
     Dim _FillStyle As FillTypes
     Dim _HoverBackColor As Color, _IsCheckable As Boolean, _IsMouseActive As Boolean
@@ -106,9 +106,6 @@ Public Class i68ActiveButton
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        Dim myRect As Rectangle
-        myRect = Me.ClientRectangle
-        myRect = i68ActiveButton.AdjustRect(Me.ClientRectangle, Me.Padding)
         If Me.Text <> "" Then DrawString()
     End Sub
 
@@ -587,8 +584,8 @@ Public Class i68ActiveButton
 
                     ' the wrapping is not affected by scale or mirroring
                     ' get a rectangle that has the image unscaled and unmirrored in the wrap rectangles space
-                    Dim translatedWrapRectangle As Point = New Point(wrapRectangle.X - layoutRectangle.X, wrapRectangle.Y - layoutRectangle.Y)
-                    Dim r2 As Rectangle = New Rectangle(translatedWrapRectangle, wrapRectangle.Size)
+                    Dim translatedWrapPoint As Point = New Point(wrapRectangle.X - layoutRectangle.X, wrapRectangle.Y - layoutRectangle.Y)
+                    Dim r2 As Rectangle = New Rectangle(translatedWrapPoint, wrapRectangle.Size)
                     g.DrawImage(BackgroundImage, wrapRectangle, r2.X, r2.Y, r2.Width, r2.Height, GraphicsUnit.Pixel)
                     Return
                 End If
@@ -658,10 +655,10 @@ Public Class i68ActiveButton
     End Sub
 
     Protected Sub DrawString()
-        Dim myComplete As Color = Me.ForeColor
+        Dim myTextColor As Color = Me.ForeColor
 
         If Me.Enabled = False Then
-            If (Me.DisabledMode = DisabledModes.ForecolorOnly) Or (Me.DisabledMode = DisabledModes.Full) Then myComplete = ControlPaint.Light(Color.Gray, 0.8)
+            If (Me.DisabledMode = DisabledModes.ForecolorOnly) Or (Me.DisabledMode = DisabledModes.Full) Then myTextColor = ControlPaint.Light(Color.Gray, 0.8)
         End If
 
         Dim myWidth As Integer, myHeight As Integer
@@ -673,7 +670,7 @@ Public Class i68ActiveButton
         myWidth = CLng(Me.Width - myMesSize.Width) \ 2
         myHeight = CLng(Me.Height - myMesSize.Height) \ 2
 
-        Dim myBrush As New SolidBrush(myComplete)
+        Dim myBrush As New SolidBrush(myTextColor)
         myG.DrawString(Me.Text, Me.Font, myBrush, myWidth, myHeight)
         myBrush.Dispose()
 
