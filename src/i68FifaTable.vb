@@ -402,16 +402,16 @@ Public Class i68FifaTable
     ''' </summary>
     Private Function ReadCSVLine(line As String, nTokens As Integer) As String()
         Try
-            Dim Lentgh As Integer
+            Dim tabPos As Integer
             Dim pos As Integer = 0
             Dim Token As String
             Dim ScriptTokens(nTokens - 1) As String
             For i = 0 To nTokens - 2
                 ' When the line has fewer tabs than nTokens - 1, IndexOf gives -1, Substring
                 ' throws and Nothing is returned.
-                Lentgh = line.IndexOf(vbTab, pos)
-                Token = line.Substring(pos, Lentgh - pos)
-                pos = Lentgh + 1
+                tabPos = line.IndexOf(vbTab, pos)
+                Token = line.Substring(pos, tabPos - pos)
+                pos = tabPos + 1
                 Token = Token.Replace("\n", vbLf)
                 Token = Token.Replace("\r", vbCr)
                 ScriptTokens(i) = Token.Replace("\t", vbTab)
