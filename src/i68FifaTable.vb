@@ -433,15 +433,15 @@ Public Class i68FifaTable
     ''' startid 632 with 633 and 634 present gives 635.
     ''' </summary>
     Public Function SearchFreeId(idcolumnname As String, startid As Integer) As Integer
-        Dim Column As Integer = 0
+        Dim RowIndex As Integer = 0
         Dim ID As Integer = startid
         Dim dataview As New DataView(DataTable)
         dataview.Sort = idcolumnname
         Try
             ' DataView.Find returns -1 when no row has the key, which ends the loop.
-            While Column >= 0
+            While RowIndex >= 0
                 ID += 1
-                Column = dataview.Find(ID)
+                RowIndex = dataview.Find(ID)
             End While
         Catch ex As Exception
             ' Nothing in an Integer function yields 0.
