@@ -43,8 +43,7 @@ Public Class i68BHManager
 #Region " Methods "
 
     Public Function GetHash(ByVal fileName As String) As ULong
-        Dim hash As ULong = FifaLibrary.FifaUtil.ComputeBhHash(fileName)
-        Return hash
+        Return FifaLibrary.FifaUtil.ComputeBhHash(fileName)
     End Function
 
     Public Function GetReference(ByVal fileName As String) As Boolean
