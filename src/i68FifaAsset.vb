@@ -79,7 +79,7 @@ Public Class i68FifaAsset
 
         ' Only the .big and .dds forms depend on the game version. The .rx3 adboards above match
         ' in any version.
-        If i68FifaManager.GameVersion < 15 Then Return False
+        If i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa15 Then Return False
 
         If Strings.Left(File.Name, 7).ToLower = "adboard" And Path.GetExtension(File.Name) = ".big" Then
             RelativeFifaName = "data\ui\game\adboards\" & File.Name
@@ -140,7 +140,7 @@ Public Class i68FifaAsset
 
         ' Bench player files are only recognised for version 14 and below. Later versions return
         ' False before the name is even parsed.
-        If i68FifaManager.GameVersion > 14 Then Return False
+        If i68FifaManager.GameVersion > i68FifaManager.GameVersions.Fifa14 Then Return False
 
         GetCommonNameInfos()
 
@@ -190,7 +190,7 @@ Public Class i68FifaAsset
             ' Versions 15 to 17 use the slc folder. Every other version, lower or higher, uses
             ' manager.
             Select Case i68FifaManager.GameVersion
-                Case 15 To 17
+                Case i68FifaManager.GameVersions.Fifa15 To i68FifaManager.GameVersions.Fifa17
                     RelativeFifaName = "data\sceneassets\slc\" & File.Name
                 Case Else
                     RelativeFifaName = "data\sceneassets\manager\" & File.Name
@@ -200,7 +200,7 @@ Public Class i68FifaAsset
         ElseIf i68FifaForm.IsRMWorkingEnabled = True Then
             If Strings.Left(File.Name, 15).ToLower = "specificmanager" And NameNumbers.Count = 3 Then
                 Select Case i68FifaManager.GameVersion
-                    Case 15 To 17
+                    Case i68FifaManager.GameVersions.Fifa15 To i68FifaManager.GameVersions.Fifa17
                         RelativeFifaName = "data\sceneassets\slc\" & File.Name
                     Case Else
                         RelativeFifaName = "data\sceneassets\manager\" & File.Name
@@ -220,7 +220,7 @@ Public Class i68FifaAsset
         Me.IsTextureFile = True
 
         ' This covers version 14 and later.
-        If Not i68FifaManager.GameVersion < 14 Then
+        If Not i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa14 Then
             If Strings.Left(File.Name, 2).ToLower = "f_" And NameNumbers.Count = 1 Then
                 RelativeFifaName = "data\ui\artassets\countryflags\" & File.Name
                 Return True
@@ -238,7 +238,7 @@ Public Class i68FifaAsset
         GetCommonNameInfos()
         Me.IsTextureFile = True
 
-        If Not i68FifaManager.GameVersion < 14 Then
+        If Not i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa14 Then
             If Strings.Left(File.Name, 2).ToLower = "nw" And NameNumbers.Count = 3 Then
                 RelativeFifaName = "data\ui\imgAssets\cmnews\" & File.Name
                 Return True
@@ -255,7 +255,7 @@ Public Class i68FifaAsset
         GetCommonNameInfos()
         Me.IsTextureFile = True
 
-        If Not i68FifaManager.GameVersion < 15 Then
+        If Not i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa15 Then
             If Strings.Left(File.Name, 10).ToLower = "cmsponsors" And NameNumbers.Count = 1 Then
                 RelativeFifaName = "data\ui\imgAssets\cmsponsors\" & File.Name
                 Return True
@@ -368,8 +368,8 @@ Public Class i68FifaAsset
             If Strings.Left(File.Name, 13).ToLower = "playergkglove" Then
                 ' VB's And binds tighter than Or. This reads as (2 numbers and version up to 14)
                 ' or (4 numbers and version above 14).
-                If NameNumbers.Count = 2 And i68FifaManager.GameVersion <= 14 Or _
-                NameNumbers.Count = 4 And i68FifaManager.GameVersion > 14 Then
+                If NameNumbers.Count = 2 And i68FifaManager.GameVersion <= i68FifaManager.GameVersions.Fifa14 Or _
+                NameNumbers.Count = 4 And i68FifaManager.GameVersion > i68FifaManager.GameVersions.Fifa14 Then
                     RelativeFifaName = "data\sceneassets\playergkglove\" & File.Name
                     Return True
                 End If
@@ -849,7 +849,7 @@ Public Class i68FifaAsset
             ' versions 15 and 16 a player shoe carries 4 numbers, and in every other version it
             ' carries 3.
             Select Case i68FifaManager.GameVersion
-                Case 15, 16
+                Case i68FifaManager.GameVersions.Fifa15, i68FifaManager.GameVersions.Fifa16
                     If Strings.Left(File.Name, 10).ToLower = "playershoe" And NameNumbers.Count = 4 Then
                         RelativeFifaName = "data\sceneassets\shoe\" & File.Name
                         Return True
@@ -911,7 +911,7 @@ Public Class i68FifaAsset
             ' Plain tournament files change folder by version. The specific form below always uses
             ' the tournament folder, whatever the version.
             Select Case i68FifaManager.GameVersion
-                Case 15 To 17
+                Case i68FifaManager.GameVersions.Fifa15 To i68FifaManager.GameVersions.Fifa17
                     RelativeFifaName = "data\sceneassets\tournament\" & File.Name
                 Case Else
                     RelativeFifaName = "data\sceneassets\tournamentdress\" & File.Name
@@ -947,7 +947,7 @@ Public Class i68FifaAsset
     Public Function IsWarmUpFile() As Boolean
 
         ' Exit Function returns False here, so warm-up files are never matched below version 15.
-        If i68FifaManager.GameVersion < 15 Then Exit Function
+        If i68FifaManager.GameVersion < i68FifaManager.GameVersions.Fifa15 Then Exit Function
 
         GetCommonNameInfos()
 
