@@ -819,11 +819,11 @@ Public Module i68FifaManager
                         End If
 
                     Case "head"
-                        Dim myIsHeadLod As Boolean = False
-                        If myAsset.IsHeadFile(myIsHeadLod) Then
+                        Dim myIsHeadBump As Boolean = False
+                        If myAsset.IsHeadFile(myIsHeadBump) Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
-                            ' A head file flagged as LOD is logged as a bump map, not as a model.
-                            If myIsHeadLod Then
+                            ' A head file flagged as a bump map is logged as one, not as a model.
+                            If myIsHeadBump Then
                                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                                     Logger.WriteLine("identificata bumpmap testa compatibile.")
                                 Else
