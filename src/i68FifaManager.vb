@@ -1801,8 +1801,8 @@ Public Module i68FifaManager
             End If
             ' The index of the given archive is rebuilt by i68BHManager with the mode passed in.
             ' Both a failed rebuild and an exception return False.
-            Dim mynr As New i68BHManager(mybigfile)
-            If mynr.Regenerate(regmode) Then
+            Dim myBHFile As New i68BHManager(mybigfile)
+            If myBHFile.Regenerate(regmode) Then
                 Return True ' The regeneration is successful
             End If
         Catch ex As Exception
