@@ -1260,13 +1260,13 @@ Public Module i68FifaManager
             For locIndex = 0 To 20
 
                 If IsDemoVersion And GameVersion = GameVersions.Fifa16 Then
-                    If locIndex = 7 Or locIndex = 9 Or locIndex = 10 Then
+                    If locIndex = Localizations.hun_hu Or locIndex = Localizations.jpn_jp Or locIndex = Localizations.kor_kr Then
                         Continue For
                     End If
                 End If
 
                 If GameVersion < GameVersions.Fifa16 Then
-                    If locIndex = 20 Then
+                    If locIndex = Localizations.tur_tr Then
                         Continue For
                     End If
                 End If
