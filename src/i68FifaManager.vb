@@ -1478,7 +1478,7 @@ Public Module i68FifaManager
         ' The loop counts down from the requested version to 12. When IsGameVersionFree is False,
         ' only the requested number is tried. For example, Fifa16 with a free search tries 16, 15,
         ' 14, 13 and then 12. Numbers below 12 are never probed.
-        For i As Integer = CType(GameVersionFor, Integer) To 12 Step -1
+        For i As Integer = CType(GameVersionFor, Integer) To GameVersions.Fifa12 Step -1
             If (IsGameVersionFree = False) And (i <> CType(GameVersionFor, Integer)) Then
                 Continue For
             End If
