@@ -894,7 +894,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
             Dim type As String = ParameterList(3)
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -909,7 +909,7 @@ Public Class i68FifaScript
             Dim kitnew As New i68FifaKit
             ' The third parameter goes into the same Search slot that CloneTeamKit fills with the
             ' kit year.
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -951,7 +951,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
 
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -964,7 +964,7 @@ Public Class i68FifaScript
             End If
 
             Dim kitnew As New i68FifaKit
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -1072,7 +1072,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
 
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -1085,7 +1085,7 @@ Public Class i68FifaScript
             End If
 
             Dim kitnew As New i68FifaKit
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -1139,7 +1139,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
 
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -1152,7 +1152,7 @@ Public Class i68FifaScript
             End If
 
             Dim kitnew As New i68FifaKit
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
