@@ -1211,8 +1211,8 @@ Public Class i68FifaScript
             Dim swtname As String = ParameterList(0)
             Dim [or] As Integer = Val(ParameterList(1))
 
-            Dim iteam As New i68FifaPlayer
-            If Not iteam.Search(swtname) Then
+            Dim player As New i68FifaPlayer
+            If Not player.Search(swtname) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("calciatore non riconoscuto o inesistente")
                 Else
@@ -1226,7 +1226,7 @@ Public Class i68FifaScript
             Dim dv As New DataView(servicetable.DataTable)
             dv.Sort = "playerid"
             dv.RowStateFilter = DataViewRowState.CurrentRows
-            dv.RowFilter = "playerid=" & iteam.ID.ToString
+            dv.RowFilter = "playerid=" & player.ID.ToString
             If dv.Count > 0 Then
                 dv(0)("overallrating") = [or]
             End If
