@@ -551,8 +551,8 @@ Public Class i68FifaScript
         Try
             Dim shortname As String = ParameterList(0)
             Dim longname As String = ParameterList(1)
-            Dim league As New i68FifaTournament
-            If Not league.Search(shortname) Then
+            Dim tournament As New i68FifaTournament
+            If Not tournament.Search(shortname) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("torneo non riconoscuto o inesistente")
                 Else
@@ -578,7 +578,7 @@ Public Class i68FifaScript
             Dim key As String = ""
             Dim dv As New DataView(table.DataTable)
             dv.Sort = "stringid"
-            key = "TrophyName_Abbr15_" & league.ID.ToString
+            key = "TrophyName_Abbr15_" & tournament.ID.ToString
             dv.RowFilter = "stringid='" & key & "'"
             If dv.Count > 0 Then
                 dv(0)("sourcetext") = longname
