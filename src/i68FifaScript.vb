@@ -1736,7 +1736,7 @@ Public Class i68FifaScript
     ''' </summary>
     Public Function MergeTable(ByVal servicetable As DataTable, ByVal keycolumn As String, ByVal idcolumn As String, ByVal lastoriginalid As Integer, ByVal comparedcolumn1 As String, ByVal comparedcolumn2 As String, ByVal comparedcolumn3 As String, ByVal canadd As Boolean, ByVal canoverwrite As Boolean) As String
         Dim id As Integer = lastoriginalid
-        Dim addedrecords As Integer = 0
+        Dim newrecordid As Integer = 0
         Dim originals() As DataRow = servicetable.Select("", idcolumn)
         Dim target As New i68FifaTable
         target.DataTable = i68FifaManager.MainDatabase.GetTable(servicetable.TableName).ConvertToDataTable()
@@ -1787,15 +1787,15 @@ Public Class i68FifaScript
                             id += 1
                             index = tdv2.Find(id)
                         End While
-                        addedrecords = id
+                        newrecordid = id
                     Else
-                        addedrecords = original(idcolumn)
+                        newrecordid = original(idcolumn)
                     End If
                     Dim newrecord As DataRow = target.DataTable.NewRow
                     For Each column As DataColumn In target.DataTable.Columns
                         Try
                             If column.ColumnName = idcolumn Then
-                                newrecord(column.ColumnName) = addedrecords
+                                newrecord(column.ColumnName) = newrecordid
                             Else
                                 newrecord(column.ColumnName) = original(column.ColumnName)
                             End If
