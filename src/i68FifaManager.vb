@@ -819,11 +819,11 @@ Public Module i68FifaManager
                         End If
 
                     Case "head"
-                        Dim myIsHeadLod As Boolean = False
-                        If myAsset.IsHeadFile(myIsHeadLod) Then
+                        Dim myIsHeadBump As Boolean = False
+                        If myAsset.IsHeadFile(myIsHeadBump) Then
                             myFile.RelativeFifaName = myAsset.RelativeFifaName
-                            ' A head file flagged as LOD is logged as a bump map, not as a model.
-                            If myIsHeadLod Then
+                            ' A head file flagged as a bump map is logged as one, not as a model.
+                            If myIsHeadBump Then
                                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                                     Logger.WriteLine("identificata bumpmap testa compatibile.")
                                 Else
@@ -1260,13 +1260,13 @@ Public Module i68FifaManager
             For locIndex = 0 To 20
 
                 If IsDemoVersion And GameVersion = GameVersions.Fifa16 Then
-                    If locIndex = 7 Or locIndex = 9 Or locIndex = 10 Then
+                    If locIndex = Localizations.hun_hu Or locIndex = Localizations.jpn_jp Or locIndex = Localizations.kor_kr Then
                         Continue For
                     End If
                 End If
 
                 If GameVersion < GameVersions.Fifa16 Then
-                    If locIndex = 20 Then
+                    If locIndex = Localizations.tur_tr Then
                         Continue For
                     End If
                 End If
@@ -1478,7 +1478,7 @@ Public Module i68FifaManager
         ' The loop counts down from the requested version to 12. When IsGameVersionFree is False,
         ' only the requested number is tried. For example, Fifa16 with a free search tries 16, 15,
         ' 14, 13 and then 12. Numbers below 12 are never probed.
-        For i As Integer = CType(GameVersionFor, Integer) To 12 Step -1
+        For i As Integer = CType(GameVersionFor, Integer) To GameVersions.Fifa12 Step -1
             If (IsGameVersionFree = False) And (i <> CType(GameVersionFor, Integer)) Then
                 Continue For
             End If
@@ -1801,8 +1801,8 @@ Public Module i68FifaManager
             End If
             ' The index of the given archive is rebuilt by i68BHManager with the mode passed in.
             ' Both a failed rebuild and an exception return False.
-            Dim mynr As New i68BHManager(mybigfile)
-            If mynr.Regenerate(regmode) Then
+            Dim myBHFile As New i68BHManager(mybigfile)
+            If myBHFile.Regenerate(regmode) Then
                 Return True ' The regeneration is successful
             End If
         Catch ex As Exception

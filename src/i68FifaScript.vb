@@ -551,8 +551,8 @@ Public Class i68FifaScript
         Try
             Dim shortname As String = ParameterList(0)
             Dim longname As String = ParameterList(1)
-            Dim league As New i68FifaTournament
-            If Not league.Search(shortname) Then
+            Dim tournament As New i68FifaTournament
+            If Not tournament.Search(shortname) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("torneo non riconoscuto o inesistente")
                 Else
@@ -578,7 +578,7 @@ Public Class i68FifaScript
             Dim key As String = ""
             Dim dv As New DataView(table.DataTable)
             dv.Sort = "stringid"
-            key = "TrophyName_Abbr15_" & league.ID.ToString
+            key = "TrophyName_Abbr15_" & tournament.ID.ToString
             dv.RowFilter = "stringid='" & key & "'"
             If dv.Count > 0 Then
                 dv(0)("sourcetext") = longname
@@ -894,7 +894,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
             Dim type As String = ParameterList(3)
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -909,7 +909,7 @@ Public Class i68FifaScript
             Dim kitnew As New i68FifaKit
             ' The third parameter goes into the same Search slot that CloneTeamKit fills with the
             ' kit year.
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -951,7 +951,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
 
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -964,7 +964,7 @@ Public Class i68FifaScript
             End If
 
             Dim kitnew As New i68FifaKit
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -1072,7 +1072,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
 
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -1085,7 +1085,7 @@ Public Class i68FifaScript
             End If
 
             Dim kitnew As New i68FifaKit
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -1139,7 +1139,7 @@ Public Class i68FifaScript
         Try
             Dim swtname As String = ParameterList(0)
             Dim kit As String = ParameterList(1)
-            Dim collar As String = ParameterList(2)
+            Dim kityear As String = ParameterList(2)
 
             Dim team1 As New i68FifaTeam
             If Not team1.Search(swtname) Then
@@ -1152,7 +1152,7 @@ Public Class i68FifaScript
             End If
 
             Dim kitnew As New i68FifaKit
-            If Not kitnew.Search(team1.ID, kit, collar) Then
+            If Not kitnew.Search(team1.ID, kit, kityear) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("kit non individuato o inesistente")
                 Else
@@ -1211,8 +1211,8 @@ Public Class i68FifaScript
             Dim swtname As String = ParameterList(0)
             Dim [or] As Integer = Val(ParameterList(1))
 
-            Dim iteam As New i68FifaPlayer
-            If Not iteam.Search(swtname) Then
+            Dim player As New i68FifaPlayer
+            If Not player.Search(swtname) Then
                 If i68FifaForm.CurrentLanguage = i68FifaForm.AppLanguages.Ita Then
                     i68FifaForm.Logger.WriteLine("calciatore non riconoscuto o inesistente")
                 Else
@@ -1226,7 +1226,7 @@ Public Class i68FifaScript
             Dim dv As New DataView(servicetable.DataTable)
             dv.Sort = "playerid"
             dv.RowStateFilter = DataViewRowState.CurrentRows
-            dv.RowFilter = "playerid=" & iteam.ID.ToString
+            dv.RowFilter = "playerid=" & player.ID.ToString
             If dv.Count > 0 Then
                 dv(0)("overallrating") = [or]
             End If
@@ -1736,7 +1736,7 @@ Public Class i68FifaScript
     ''' </summary>
     Public Function MergeTable(ByVal servicetable As DataTable, ByVal keycolumn As String, ByVal idcolumn As String, ByVal lastoriginalid As Integer, ByVal comparedcolumn1 As String, ByVal comparedcolumn2 As String, ByVal comparedcolumn3 As String, ByVal canadd As Boolean, ByVal canoverwrite As Boolean) As String
         Dim id As Integer = lastoriginalid
-        Dim addedrecords As Integer = 0
+        Dim newrecordid As Integer = 0
         Dim originals() As DataRow = servicetable.Select("", idcolumn)
         Dim target As New i68FifaTable
         target.DataTable = i68FifaManager.MainDatabase.GetTable(servicetable.TableName).ConvertToDataTable()
@@ -1787,15 +1787,15 @@ Public Class i68FifaScript
                             id += 1
                             index = tdv2.Find(id)
                         End While
-                        addedrecords = id
+                        newrecordid = id
                     Else
-                        addedrecords = original(idcolumn)
+                        newrecordid = original(idcolumn)
                     End If
                     Dim newrecord As DataRow = target.DataTable.NewRow
                     For Each column As DataColumn In target.DataTable.Columns
                         Try
                             If column.ColumnName = idcolumn Then
-                                newrecord(column.ColumnName) = addedrecords
+                                newrecord(column.ColumnName) = newrecordid
                             Else
                                 newrecord(column.ColumnName) = original(column.ColumnName)
                             End If

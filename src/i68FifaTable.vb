@@ -402,16 +402,16 @@ Public Class i68FifaTable
     ''' </summary>
     Private Function ReadCSVLine(line As String, nTokens As Integer) As String()
         Try
-            Dim Lentgh As Integer
+            Dim tabPos As Integer
             Dim pos As Integer = 0
             Dim Token As String
             Dim ScriptTokens(nTokens - 1) As String
             For i = 0 To nTokens - 2
                 ' When the line has fewer tabs than nTokens - 1, IndexOf gives -1, Substring
                 ' throws and Nothing is returned.
-                Lentgh = line.IndexOf(vbTab, pos)
-                Token = line.Substring(pos, Lentgh - pos)
-                pos = Lentgh + 1
+                tabPos = line.IndexOf(vbTab, pos)
+                Token = line.Substring(pos, tabPos - pos)
+                pos = tabPos + 1
                 Token = Token.Replace("\n", vbLf)
                 Token = Token.Replace("\r", vbCr)
                 ScriptTokens(i) = Token.Replace("\t", vbTab)
@@ -433,15 +433,15 @@ Public Class i68FifaTable
     ''' startid 632 with 633 and 634 present gives 635.
     ''' </summary>
     Public Function SearchFreeId(idcolumnname As String, startid As Integer) As Integer
-        Dim Column As Integer = 0
+        Dim RowIndex As Integer = 0
         Dim ID As Integer = startid
         Dim dataview As New DataView(DataTable)
         dataview.Sort = idcolumnname
         Try
             ' DataView.Find returns -1 when no row has the key, which ends the loop.
-            While Column >= 0
+            While RowIndex >= 0
                 ID += 1
-                Column = dataview.Find(ID)
+                RowIndex = dataview.Find(ID)
             End While
         Catch ex As Exception
             ' Nothing in an Integer function yields 0.
