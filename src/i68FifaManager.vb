@@ -1794,11 +1794,6 @@ Public Module i68FifaManager
     Public Function RegenerateIndexFile(ByVal mybigfile As FifaBigFile, ByVal regmode As RegenerationModes) As Boolean
 
         Try
-            Dim mycontenticludes_foldertoscan As Boolean
-            mycontenticludes_foldertoscan = True
-            If regmode = RegenerationModes.IgnoreExternalFiles Then
-                mycontenticludes_foldertoscan = False
-            End If
             ' The index of the given archive is rebuilt by i68BHManager with the mode passed in.
             ' Both a failed rebuild and an exception return False.
             Dim myBHFile As New i68BHManager(mybigfile)
